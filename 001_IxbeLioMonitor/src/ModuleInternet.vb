@@ -1,0 +1,21 @@
+Imports System.Net
+
+Module ModuleInternet
+    Public Function Descargar_Archivo(ByVal Url As String, ByVal Path_Destino As String) As Boolean
+
+        Try
+            'Creamos una instancia de la clase WebClient
+            Dim cliente As New WebClient()
+            'Con el método DownloadFile descargamos el archivo, pasándole el Url y el destino
+            cliente.DownloadFile(Url, Path_Destino)
+
+            Return True
+
+        Catch ex As Exception
+
+            Return False
+
+        End Try
+
+    End Function
+End Module
