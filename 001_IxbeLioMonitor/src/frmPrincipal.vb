@@ -91,7 +91,7 @@ Partial Public Class frmPrincipal
             VerificarSerial()
         End If
 
-        Dim D3es As New Simple3Des("CHANGE_ME_KEY")
+        Dim D3es As New Simple3Des("<ENCRYPTION_KEY>")
 
         'Guardar la Fecha Dia
         FechaDiaWEB = Format(BuscarFechaLocal(), "yyyy-MM-dd")
