@@ -1,7 +1,9 @@
 ' The stand-ins' console program: it starts, on 127.0.0.1, the SQL Server stand-in
-' (ServidorSql.vb), and keeps running until it is stopped.
+' (ServidorSql.vb), the web service and the licence server (ServidorWeb.vb), and keeps running
+' until it is stopped.
 '
 '   mono Stubs.exe --datos CARPETA [--sql PUERTO] [--login USUARIO:CLAVE] [--script BASE=ARCHIVO]...
+'                  [--web PUERTO] [--licencia PUERTO]
 Module Programa
 
     Sub Main(ByVal args As String())
@@ -22,6 +24,11 @@ Module Programa
             Next
         End If
         sql.Iniciar()
+        Dim web As New ServidorWeb(CInt(Opcion("--web", "8080")), Path.Combine(datos, "web"), False)
+        web.Iniciar()
+        Dim licencia As New ServidorWeb(CInt(Opcion("--licencia", "8081")), Path.Combine(datos, "licencia"), True)
+        licencia.Iniciar()
+        Console.WriteLine("Web service stand-in on http://127.0.0.1:" & Opcion("--web", "8080") & "/, licence server stand-in on http://127.0.0.1:" & Opcion("--licencia", "8081") & "/")
         Console.WriteLine("SQL Server stand-in on 127.0.0.1:" & Opcion("--sql", "1433") & ", data in " & datos)
         Threading.Thread.Sleep(Threading.Timeout.Infinite)
     End Sub
