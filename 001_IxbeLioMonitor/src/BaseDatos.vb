@@ -26,13 +26,14 @@ Module BaseDatos
     End Function
 
     ''' <summary>
-    ''' Ejecuta la sentencia; False si falla, con el mensaje en UltimoErrorSQL.
+    ''' Ejecuta la sentencia con sus parámetros; False si falla, con el mensaje en UltimoErrorSQL.
     ''' </summary>
-    Public Function NonQuery(ByVal Consulta As String, ByVal Cadena As String) As Boolean
+    Public Function NonQuery(ByVal Consulta As String, ByVal Cadena As String, ByVal ParamArray Parametros() As SqlParameter) As Boolean
         Try
             Using cn As New SqlConnection(Cadena)
                 cn.Open()
                 Using cmd As New SqlCommand(Consulta, cn)
+                    cmd.Parameters.AddRange(Parametros)
                     cmd.ExecuteNonQuery()
                 End Using
             End Using

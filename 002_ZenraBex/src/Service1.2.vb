@@ -42,7 +42,7 @@ Partial Public Class Service1
                 FechaAct = CStr(info.SelectToken("fecha_act"))
                 FechaVenc = CStr(info.SelectToken("fecha_venc"))
             Next
-            FechaDiaWEB = funciones.BuscarFechaLocal()
+            FechaDiaWEB = ModulePrincipal.BuscarFechaLocal()
             FechaActivacionWEB = ModulePrincipal.FechaMysql(FechaAct)
             FechaVencimientoWEB = ModulePrincipal.FechaMysql(FechaVenc)
             ' The result is in whole days, e.g. an expiry 10 days after the local date gives 10.

@@ -173,7 +173,7 @@ Partial Public Class Service1
 
             Catch ex As Exception
                 BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
-                ModuloInternet.RegistrarLog(ex.Message.ToString)
+                ModulePrincipal.RegistrarLog(ex.Message.ToString)
 
 
             End Try

@@ -164,7 +164,7 @@ Partial Public Class Service1
                     If dtSafact.Rows.Count = 0 Then
                         Dim SQLINSERT As String = "INSERT INTO SAFACT (TipoFac,NumeroD,CodSucu,CodEsta,CodUsua,Signo,FechaT,Factor,CodClie,CodVend,CodUbic,Descrip,Direc1,Direc2,Telef,ID3,Monto,MtoTax,TGravable,FechaI,FechaE,FechaV,MtoTotal,Contado,CancelT,TotalPrd,Notas1,Notas2,Notas3,Notas4,Notas5,Notas6,Notas7,Notas8,Notas9,Notas10,DesctoP) " &
                         "VALUES ('" & tipofac & "','" & numerod & "','00000','WEB','" & CodUsuario & "','1',GETDATE()," & Replace(CStr(Factor), ",", ".") & ",'" & CodCliente & "','" & CodVend & "','01','" & Nombre & "','" & Direc1 & "','" & Direc2 & "','" & Telef1 & "','" & ID3 & "'," & Replace(CStr(BaseImponible), ",", ".") & "," & Replace(CStr(Iva), ",", ".") & "," & Replace(CStr(BaseImponible), ",", ".") & ",GETDATE(),GETDATE(),GETDATE()," & Replace(CStr(total), ",", ".") & "," & Replace(CStr(total), ",", ".") & "," & Replace(CStr(total), ",", ".") & "," & Replace(CStr(BaseImponible), ",", ".") & ",'" & Notas1 & "','" & Notas2 & "','" & Notas3 & "','" & Notas4 & "','" & Notas5 & "','" & Notas6 & "','" & Notas7 & "','" & Notas8 & "','" & Notas9 & "','" & Notas10 & "'," & Replace(CStr(DesctoP), ",", ".") & " )"
-                        ModuloInternet.RegistrarLog(SQLINSERT)
+                        ModulePrincipal.RegistrarLog(SQLINSERT)
 
                         Dim resinsert As Boolean = BaseDatos.NonQuery(SQLINSERT, CadenaConex)
                         If resinsert Then
@@ -301,7 +301,7 @@ Partial Public Class Service1
             Next
 
         Catch ex As Exception
-            Call ModuloInternet.RegistrarLog("Pedidos Exception: " + ex.Message)
+            Call ModulePrincipal.RegistrarLog("Pedidos Exception: " + ex.Message)
             BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
         End Try
     End Sub

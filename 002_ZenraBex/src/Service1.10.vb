@@ -1,0 +1,70 @@
+Imports System.Data.SqlClient
+Imports System.IO
+Imports System.Net
+Imports Newtonsoft.Json
+Imports Newtonsoft.Json.Linq
+
+Partial Public Class Service1
+    Inherits System.ServiceProcess.ServiceBase
+
+    ''' <summary>
+    ''' Sube hasta 1000 cambios de la cola DsPedSsUsrs a SsusrsWs; cada fila sale de la cola al
+    ''' copiarse, antes del envío, como en las demás colas.
+    ''' </summary>
+    Private Sub Upload_Ssusrs()
+        Dim dt As DataTable = BaseDatos.HacerQuery("SELECT TOP 1000 Id,CodUsua,Descrip,SData1,SData2,SData3,CodVend,Evento FROM DsPedSsUsrs ", CadenaConex)
+        If dt.Rows.Count > 0 Then
+            Dim lista As New List(Of SsusrsDetails)
+            For i As Integer = 0 To dt.Rows.Count - 1
+                lista.Add(New SsusrsDetails With {.CodUsua = dt.Rows(i)("CodUsua"), .Descrip = dt.Rows(i)("Descrip"),
+                          .SData1 = dt.Rows(i)("SData1"), .SData2 = dt.Rows(i)("SData2"), .SData3 = dt.Rows(i)("SData3"),
+                          .CodVend = IIf(IsDBNull(dt.Rows(i)("CodVend")), "", dt.Rows(i)("CodVend")), .Evento = dt.Rows(i)("Evento")})
+                BaseDatos.NonQuery("DELETE DsPedSsUsrs WHERE Id=@Id", CadenaConex, New SqlParameter("@Id", dt.Rows(i)("Id")))
+            Next
+            EnviarCola("SsusrsWs", "SSUSRS", JsonConvert.SerializeObject(lista))
+        End If
+    End Sub 'TABLA SSUSRS
+
+    ''' <summary>
+    ''' Sube hasta 1000 cambios de la cola DsPedSaDepo a SadepoWs.
+    ''' </summary>
+    Private Sub Upload_Sadepo()
+        Dim dt As DataTable = BaseDatos.HacerQuery("SELECT TOP 1000 Id,CodUbic,Descrip,Activo,Evento FROM DsPedSaDepo ", CadenaConex)
+        If dt.Rows.Count > 0 Then
+            Dim lista As New List(Of SadepoDetails)
+            For i As Integer = 0 To dt.Rows.Count - 1
+                lista.Add(New SadepoDetails With {.CodUbic = dt.Rows(i)("CodUbic"), .Descrip = dt.Rows(i)("Descrip"),
+                          .Activo = dt.Rows(i)("Activo"), .Evento = dt.Rows(i)("Evento")})
+                BaseDatos.NonQuery("DELETE DsPedSaDepo WHERE Id=@Id", CadenaConex, New SqlParameter("@Id", dt.Rows(i)("Id")))
+            Next
+            EnviarCola("SadepoWs", "SADEPO", JsonConvert.SerializeObject(lista))
+        End If
+    End Sub 'TABLA SADEPO
+
+    ''' <summary>
+    ''' Envía el JSON al servicio web y deja en IxbeLio_Log la respuesta: la subida aceptada, el
+    ''' mensaje del servicio o el texto de la excepción.
+    ''' </summary>
+    Private Sub EnviarCola(ByVal servicio As String, ByVal tabla As String, ByVal json As String)
+        Dim log As String = "INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)"
+        Try
+            ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
+            Dim datos As Byte() = New Text.UTF8Encoding().GetBytes(json)
+            Dim request As HttpWebRequest = WebRequest.Create(varUrl & servicio)
+            request.Method = "POST"
+            request.KeepAlive = True
+            request.Timeout = 1000000
+            request.ContentType = "application/json"
+            request.ContentLength = datos.Length
+            Using st As Stream = request.GetRequestStream()
+                st.Write(datos, 0, datos.Length)
+            End Using
+            Dim respuesta As JObject = JObject.Parse(New StreamReader(request.GetResponse().GetResponseStream()).ReadToEnd())
+            Dim texto As String = If(CStr(respuesta("success")) = "COD_000", "UPLOAD TABLA " & tabla, respuesta("mensaje").ToString())
+            BaseDatos.NonQuery(log, CadenaConex, New SqlParameter("@Descripcion", texto), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+        Catch ex As Exception
+            BaseDatos.NonQuery(log, CadenaConex, New SqlParameter("@Descripcion", ex.Message), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+        End Try
+    End Sub
+
+End Class
