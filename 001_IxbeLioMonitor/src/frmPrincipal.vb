@@ -79,6 +79,8 @@ Partial Public Class frmPrincipal
 
         Dim Fsplash As New SplashIxbeLio
         Fsplash.ShowDialog()
+        ' Under Mono the window stays disabled after the splash's modal loop run inside Load.
+        Me.Enabled = True
         BuscarDatosSaint()
 
         'Cargamos el Código de Cliente.
