@@ -55,6 +55,7 @@ Public Class ServidorWeb
         End SyncLock
         Dim b As Byte() = Encoding.UTF8.GetBytes(respuesta)
         ctx.Response.StatusCode = estado
+        ctx.Response.KeepAlive = False
         ctx.Response.ContentType = "application/json"
         ctx.Response.ContentLength64 = b.Length
         ctx.Response.OutputStream.Write(b, 0, b.Length)

@@ -43,6 +43,27 @@ Friend Module Entorno
     End Function
 
     ''' <summary>
+    ''' A web service stand-in of the test's own, with an empty data folder; returns its URL.
+    ''' </summary>
+    Public Function NuevaWeb(ByRef carpetaWeb As String) As String
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim puerto As Integer = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        carpetaWeb = Path.Combine(Carpeta, "web-" & puerto)
+        Call New ServidorWeb(puerto, carpetaWeb, False).Iniciar()
+        Return "http://127.0.0.1:" & puerto & "/"
+    End Function
+
+    ''' <summary>
+    ''' The rows the web stand-in in carpetaWeb has received for servicio.
+    ''' </summary>
+    Public Function Recibido(ByVal carpetaWeb As String, ByVal servicio As String) As Newtonsoft.Json.Linq.JArray
+        Dim archivo As String = Path.Combine(carpetaWeb, servicio & ".json")
+        Return If(File.Exists(archivo), Newtonsoft.Json.Linq.JArray.Parse(File.ReadAllText(archivo)), New Newtonsoft.Json.Linq.JArray())
+    End Function
+
+    ''' <summary>
     ''' Makes a new working folder the current one, with configuracion.ini for the database of
     ''' cadena and the web stand-in, and the folder RegistrarLog writes to.
     ''' </summary>
@@ -53,6 +74,19 @@ Friend Module Entorno
         Environment.CurrentDirectory = carpetaTrabajo
         IxbeLioMonitor.ModulePrincipal.CrearArchivoConfiguracionBD(c.DataSource, c.InitialCatalog, c.UserID, c.Password, "http://127.0.0.1:" & PuertoWeb & "/")
     End Sub
+
+    ''' <summary>
+    ''' The main window after its Load, with the customer number and the expired dates as
+    ''' activation leaves them, plain.
+    ''' </summary>
+    Public Function AbrirPrincipal() As IxbeLioMonitor.frmPrincipal
+        SaveSetting("Garrarix_IxbeLio", "Counts", "CodUsuarioWEB", "1001")
+        SaveSetting("Garrarix_IxbeLio", "Counts", "FechaActivacionWEB", "2024-01-01")
+        SaveSetting("Garrarix_IxbeLio", "Counts", "FechaVencimientoWEB", "2025-01-01")
+        Dim f As New IxbeLioMonitor.frmPrincipal
+        f.Show()
+        Return f
+    End Function
 
     Public Function Invocar(ByVal objeto As Object, ByVal metodo As String, ByVal ParamArray args() As Object) As Object
         Return objeto.GetType().GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objeto, args)

@@ -6,19 +6,6 @@ Imports IxbeLioMonitor
 ''' </summary>
 Public Class MonitorTests
 
-    ''' <summary>
-    ''' The main window after its Load, with the customer number and the expired dates as
-    ''' activation leaves them, plain.
-    ''' </summary>
-    Private Shared Function AbrirPrincipal(ByVal cadena As String) As frmPrincipal
-        SaveSetting("Garrarix_IxbeLio", "Counts", "CodUsuarioWEB", "1001")
-        SaveSetting("Garrarix_IxbeLio", "Counts", "FechaActivacionWEB", "2024-01-01")
-        SaveSetting("Garrarix_IxbeLio", "Counts", "FechaVencimientoWEB", "2025-01-01")
-        Dim f As New frmPrincipal
-        f.Show()
-        Return f
-    End Function
-
     Private Shared Function Grid(ByVal f As frmPrincipal) As List(Of String)
         Return CType(Campo(f, "_DataGridView1"), DataGridView).Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(1).Value)).ToList()
     End Function
@@ -49,7 +36,7 @@ Public Class MonitorTests
         PrepararSucursales(cadena)
         BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('primero','')", cadena)
         BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('segundo','')", cadena)
-        Using f As frmPrincipal = AbrirPrincipal(cadena)
+        Using f As frmPrincipal = AbrirPrincipal()
             Assert.Equal("Licencia Vencida", CType(Campo(f, "_ToolStripStatusLabel3"), ToolStripStatusLabel).Text)
             Assert.False(CType(Campo(f, "_cmdSincronizar"), Button).Enabled)
             Assert.Equal(CStr(DateDiff(DateInterval.Day, Today, #1/1/2025#)), CType(Campo(f, "_ToolStripDiasName"), ToolStripStatusLabel).Text)
@@ -73,7 +60,7 @@ Public Class MonitorTests
         Dim cadena As String = NuevaBase()
         CarpetaDeTrabajo(cadena)
         PrepararSucursales(cadena)
-        Using f As frmPrincipal = AbrirPrincipal(cadena)
+        Using f As frmPrincipal = AbrirPrincipal()
             BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAEXIS','')", cadena)
             BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('LICENCIA VENCIDA o SIN CONEXION: ','')", cadena)
             Invocar(f, "Timer1_Tick", Nothing, EventArgs.Empty)
@@ -95,7 +82,7 @@ Public Class MonitorTests
         Dim cadena As String = NuevaBase()
         CarpetaDeTrabajo(cadena)
         PrepararSucursales(cadena)
-        Using f As frmPrincipal = AbrirPrincipal(cadena)
+        Using f As frmPrincipal = AbrirPrincipal()
             Dim estado As Label = CType(Campo(f, "_lblEstado"), Label)
             ' Under Mono ServiceController throws: Play ends stopped, Stop ends as running.
             Invocar(f, "cmdPlay_Click", Nothing, EventArgs.Empty)
