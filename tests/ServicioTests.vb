@@ -36,6 +36,10 @@ Public Class ServicioTests
         Dim servicio As New Service1
         Invocar(servicio, "OnStart", New Object() {New String() {}})
         Invocar(servicio, "OnStop")
+        ' The timers do nothing in the minute from 23:59.
+        Do While Now.TimeOfDay >= New TimeSpan(23, 59, 0)
+            Threading.Thread.Sleep(1000)
+        Loop
         Invocar(servicio, "tim_Reg_Syncher_1_Elapsed", Nothing, Nothing)
         Invocar(servicio, "tim_Reg_Syncher_Elapsed", Nothing, Nothing)
         Assert.Equal(0, DiasDisponibles)

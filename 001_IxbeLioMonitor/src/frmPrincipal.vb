@@ -77,19 +77,19 @@ Partial Public Class frmPrincipal
         'Verificamos si ya existe el archivo de configuración.
         LeerArchivoConfiguracionBD()
 
-        Dim Fsplash As New SplashIxbeLio
-        Fsplash.ShowDialog()
-        ' Under Mono the window stays disabled after the splash's modal loop run inside Load.
-        Me.Enabled = True
-        BuscarDatosSaint()
-
         'Cargamos el Código de Cliente.
         CodUsuarioWEB = CInt(GetSetting("Garrarix_IxbeLio", "Counts", "CodUsuarioWEB", ""))
-        ' End stops the whole process at once, so nothing below runs without a working connection.
+        ' End stops the whole process at once, so nothing below runs without a working connection:
+        ' the splash and BuscarDatosSaint already query the database.
         If Not BaseDatos.ProbarConexion(CadenaConex) Then
             MessageBox.Show("Problemas de Comunicación con la BD. Verifique.", "Informe de Sistemas", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End
         Else
+            Dim Fsplash As New SplashIxbeLio
+            Fsplash.ShowDialog()
+            ' Under Mono the window stays disabled after the splash's modal loop run inside Load.
+            Me.Enabled = True
+            BuscarDatosSaint()
             VerificarSerial()
         End If
 
