@@ -46,7 +46,7 @@ Partial Public Class Service1
     ''' mensaje del servicio o el texto de la excepción.
     ''' </summary>
     Private Sub EnviarCola(ByVal servicio As String, ByVal tabla As String, ByVal json As String)
-        Dim log As String = "INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)"
+        Dim texto As String
         Try
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
             Dim datos As Byte() = New Text.UTF8Encoding().GetBytes(json)
@@ -60,11 +60,11 @@ Partial Public Class Service1
                 st.Write(datos, 0, datos.Length)
             End Using
             Dim respuesta As JObject = JObject.Parse(New StreamReader(request.GetResponse().GetResponseStream()).ReadToEnd())
-            Dim texto As String = If(CStr(respuesta("success")) = "COD_000", "UPLOAD TABLA " & tabla, respuesta("mensaje").ToString())
-            BaseDatos.NonQuery(log, CadenaConex, New SqlParameter("@Descripcion", texto), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+            texto = If(CStr(respuesta("success")) = "COD_000", "UPLOAD TABLA " & tabla, respuesta("mensaje").ToString())
         Catch ex As Exception
-            BaseDatos.NonQuery(log, CadenaConex, New SqlParameter("@Descripcion", ex.Message), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+            texto = ex.Message
         End Try
+        BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", texto), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
     End Sub
 
 End Class
