@@ -1,7 +1,7 @@
 Imports IxbeLioMonitor
 
 ''' <summary>
-''' Jobs 2-5, 7 and 8 of the monitor, on a real SplashIxbeLio and frmPrincipal against the
+''' Jobs 2-5 and 7-9 of the monitor, on a real SplashIxbeLio and frmPrincipal against the
 ''' stand-ins; the licence stand-in refuses, so the stored dates are expired ones.
 ''' </summary>
 Public Class MonitorTests
@@ -75,6 +75,34 @@ Public Class MonitorTests
             Assert.Empty(Grid(f))
             CType(Campo(f, "_NotifyIcon1"), NotifyIcon).Visible = False
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElEnlaceAbreLaUrlConElManejadorDelSistema()
+        Dim cadena As String = NuevaBase()
+        CarpetaDeTrabajo(cadena)
+        PrepararSucursales(cadena)
+        ' The system's handler: an xdg-open of the test's own that writes what it is given.
+        Dim bin As String = Path.Combine(Environment.CurrentDirectory, "bin")
+        Directory.CreateDirectory(bin)
+        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > " & Path.Combine(bin, "abierto.txt") & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(bin, "xdg-open")).WaitForExit()
+        Dim ruta As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & ruta)
+        Try
+            Using f As frmPrincipal = AbrirPrincipal()
+                Invocar(f, "lblDominio_LinkClicked", Nothing, Nothing)
+                Dim abierto As String = Path.Combine(bin, "abierto.txt")
+                For i As Integer = 1 To 50
+                    If File.Exists(abierto) AndAlso File.ReadAllText(abierto).Length > 0 Then Exit For
+                    Threading.Thread.Sleep(100)
+                Next
+                Assert.Equal("http://127.0.0.1:" & PuertoWeb & "/", File.ReadAllText(abierto).Trim())
+                CType(Campo(f, "_NotifyIcon1"), NotifyIcon).Visible = False
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("PATH", ruta)
+        End Try
     End Sub
 
     <Fact>

@@ -290,8 +290,13 @@ Partial Public Class frmPrincipal
 
     Private Sub lblDominio_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles lblDominio.LinkClicked
         lblDominio.LinkVisited = True
-        ' Opens varUrl with the shell's default handler for that address.
-        Process.Start(varUrl)
+        ' Opens varUrl with the shell's default handler for that address; where the runtime
+        ' finds none (Mono on Linux), with xdg-open.
+        Try
+            Process.Start(varUrl)
+        Catch ex As System.ComponentModel.Win32Exception
+            Process.Start("xdg-open", varUrl)
+        End Try
     End Sub
 
 #End Region
