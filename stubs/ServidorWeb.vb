@@ -45,7 +45,7 @@ Public Class ServidorWeb
             ElseIf ctx.Request.HttpMethod = "POST" AndAlso nombre.EndsWith("Ws") Then
                 respuesta = Recibir(nombre, New StreamReader(ctx.Request.InputStream, Encoding.UTF8).ReadToEnd())
             ElseIf nombre = "DownloadPedidosWs" Then
-                respuesta = New JArray(Pedidos().Where(Function(p) p("procesado") Is Nothing)).ToString(Formatting.None)
+                respuesta = New JArray(Leer("pedidos").Where(Function(p) p("procesado") Is Nothing)).ToString(Formatting.None)
             ElseIf nombre = "getUpdatePedido" Then
                 respuesta = Confirmar(ctx.Request.QueryString("tipofac"), ctx.Request.QueryString("numerod"))
             Else
@@ -69,20 +69,22 @@ Public Class ServidorWeb
     Private Function Recibir(ByVal nombre As String, ByVal cuerpo As String) As String
         Try
             Dim filas As JArray = JArray.Parse(cuerpo)
-            Dim archivo As String = Path.Combine(Carpeta, nombre & ".json")
-            Dim todas As JArray = If(File.Exists(archivo), JArray.Parse(File.ReadAllText(archivo)), New JArray())
+            Dim todas As JArray = Leer(nombre)
             For Each f As JToken In filas
                 todas.Add(f)
             Next
-            File.WriteAllText(archivo, todas.ToString())
+            File.WriteAllText(Path.Combine(Carpeta, nombre & ".json"), todas.ToString())
             Return New JObject(New JProperty("success", "COD_000"), New JProperty("mensaje", filas.Count & " filas recibidas en " & nombre)).ToString(Formatting.None)
         Catch ex As Exception
             Return New JObject(New JProperty("success", "CODE_000"), New JProperty("mensaje", "No se recibió " & nombre & ": " & ex.Message)).ToString(Formatting.None)
         End Try
     End Function
 
-    Private Function Pedidos() As JArray
-        Dim archivo As String = Path.Combine(Carpeta, "pedidos.json")
+    ''' <summary>
+    ''' The rows kept in &lt;nombre&gt;.json; none while it does not exist.
+    ''' </summary>
+    Private Function Leer(ByVal nombre As String) As JArray
+        Dim archivo As String = Path.Combine(Carpeta, nombre & ".json")
         Return If(File.Exists(archivo), JArray.Parse(File.ReadAllText(archivo)), New JArray())
     End Function
 
@@ -90,7 +92,7 @@ Public Class ServidorWeb
     ''' Marks the order done, so DownloadPedidosWs no longer serves it.
     ''' </summary>
     Private Function Confirmar(ByVal tipofac As String, ByVal numerod As String) As String
-        Dim lista As JArray = Pedidos()
+        Dim lista As JArray = Leer("pedidos")
         Dim pedido As JToken = lista.FirstOrDefault(Function(p) CStr(p("tipofac")) = tipofac AndAlso CStr(p("numerod")) = numerod)
         If pedido Is Nothing Then Return "{""success"":""CODE_000"",""mensaje"":""Pedido no encontrado""}"
         pedido("procesado") = True
