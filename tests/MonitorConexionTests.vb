@@ -1,29 +1,69 @@
 Imports IxbeLioMonitor
 
 ''' <summary>
-''' Job 1: what the connection dialog saves is what the start reads back.
+''' Job 1: the connection dialog that the start opens, answered as a person does, and what it
+''' saves is what the start goes on with.
 ''' </summary>
 Public Class MonitorConexionTests
 
+    ''' <summary>
+    ''' Whether configuracion.ini was there when the dialog was first seen open.
+    ''' </summary>
+    Private iniAlAbrir As Boolean?
+
+    ''' <summary>
+    ''' Once the dialog has been open for espera milliseconds, fills it in for cadena and saves.
+    ''' </summary>
+    Private Sub Responder(ByVal cadena As String, ByVal espera As Integer)
+        Dim c As New SqlClient.SqlConnectionStringBuilder(cadena)
+        Dim visto As Date
+        Dim t As New Timer With {.Interval = 250, .Enabled = True}
+        AddHandler t.Tick, Sub()
+                               Dim dialogo As frmBdConex = Application.OpenForms.OfType(Of frmBdConex)().FirstOrDefault()
+                               If dialogo Is Nothing Then Return
+                               If iniAlAbrir Is Nothing Then
+                                   iniAlAbrir = File.Exists("configuracion.ini")
+                                   visto = Now
+                               End If
+                               If Now < visto.AddMilliseconds(espera) Then Return
+                               t.Stop()
+                               Campo(dialogo, "_txtServidor").Text = c.DataSource
+                               Campo(dialogo, "_txtBaseDatos").Text = c.InitialCatalog
+                               Campo(dialogo, "_txtUsuario").Text = c.UserID
+                               Campo(dialogo, "_txtClave").Text = c.Password
+                               Campo(dialogo, "_txtUrl").Text = "http://127.0.0.1:" & PuertoWeb & "/"
+                               Invocar(dialogo, "cmdGuardar_Click", Nothing, EventArgs.Empty)
+                           End Sub
+    End Sub
+
     <Fact>
-    Public Sub ElDialogoGuardaYLaConexionSeLee()
-        Directory.CreateDirectory(Carpeta)
-        Environment.CurrentDirectory = Carpeta
-        Using dialogo As New frmBdConex
-            Campo(dialogo, "_txtServidor").Text = "127.0.0.1,1433"
-            Campo(dialogo, "_txtBaseDatos").Text = "Empresa"
-            Campo(dialogo, "_txtUsuario").Text = "sa"
-            Campo(dialogo, "_txtClave").Text = "Clave'Secreta"
-            Campo(dialogo, "_txtUrl").Text = "http://127.0.0.1:8080/"
-            Invocar(dialogo, "cmdGuardar_Click", Nothing, EventArgs.Empty)
+    Public Sub ElPrimerInicioPideLaConexionYSigueConElla()
+        Dim cadena As String = NuevaBase()
+        CarpetaDeTrabajo(cadena)
+        File.Delete("configuracion.ini")
+        ' Open past the main window's 5-second timer.
+        Responder(cadena, 6000)
+        Using f As frmPrincipal = AbrirPrincipal()
+            Assert.False(iniAlAbrir)
+            Assert.DoesNotContain("clave", File.ReadAllText("configuracion.ini"))
+            Assert.Equal(cadena, ModulePrincipal.CadenaConex)
+            Assert.Equal("127.0.0.1," & PuertoSql, CType(Campo(f, "_ToolStripServerName"), ToolStripStatusLabel).Text)
+            Assert.Equal("SN-0001", CType(Campo(f, "_ToolStripSerialName"), ToolStripStatusLabel).Text)
+            Assert.True(CType(Campo(f, "_NotifyIcon1"), NotifyIcon).Visible)
+            CType(Campo(f, "_NotifyIcon1"), NotifyIcon).Visible = False
         End Using
-        Assert.DoesNotContain("Clave'Secreta", File.ReadAllText(Path.Combine(Carpeta, "configuracion.ini")))
-        Assert.Equal("127.0.0.1,1433", ModulePrincipal.BDServer)
-        Assert.Equal("Empresa", ModulePrincipal.BDName)
-        Assert.Equal("sa", ModulePrincipal.BDUser)
-        Assert.Equal("Clave'Secreta", ModulePrincipal.BDpass)
-        Assert.Equal("http://127.0.0.1:8080/", ModulePrincipal.varUrl)
-        Assert.Equal("Data Source=127.0.0.1,1433;Initial Catalog=Empresa;User ID =sa;Password=Clave'Secreta", ModulePrincipal.CadenaConex)
+    End Sub
+
+    <Fact>
+    Public Sub UnArchivoIlegibleSeBorraYElDialogoLoReemplaza()
+        Dim cadena As String = NuevaBase()
+        CarpetaDeTrabajo(cadena)
+        ' The 4th line is the password as typed, not encrypted.
+        File.WriteAllLines("configuracion.ini", {"127.0.0.1", "Empresa", "sa", "clave", "http://127.0.0.1:8080/"})
+        Responder(cadena, 0)
+        ModulePrincipal.LeerArchivoConfiguracionBD()
+        Assert.False(iniAlAbrir)
+        Assert.Equal(cadena, ModulePrincipal.CadenaConex)
     End Sub
 
 End Class

@@ -208,7 +208,7 @@ Module ModulePrincipal
 
             Catch err As Exception
                 sr.Close()
-                My.Computer.FileSystem.DeleteFile(IniFileFullPath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                FileIO.FileSystem.DeleteFile(IniFileFullPath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
 
                 Dim frmbd As New frmBdConex
 

@@ -303,7 +303,7 @@ Partial Class frmPrincipal
         '
         'Timer1
         '
-        Me.Timer1.Enabled = True
+        Me.Timer1.Enabled = False
         Me.Timer1.Interval = 5000
         '
         'MenuStrip1
