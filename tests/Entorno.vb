@@ -64,6 +64,22 @@ Friend Module Entorno
     End Function
 
     ''' <summary>
+    ''' Whether the programs closed every response they got from the web stand-in at url: with one
+    ''' connection left to that host, a request of the test's own still goes through.
+    ''' </summary>
+    Public Function ConexionesLiberadas(ByVal url As String) As Boolean
+        Net.ServicePointManager.FindServicePoint(New Uri(url)).ConnectionLimit = 1
+        Dim r As Net.WebRequest = Net.WebRequest.Create(url & "DownloadPedidosWs")
+        r.Timeout = 5000
+        Try
+            r.GetResponse().Close()
+            Return True
+        Catch ex As Net.WebException When ex.Status = Net.WebExceptionStatus.Timeout
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Makes a new working folder the current one, with configuracion.ini for the database of
     ''' cadena and the web stand-in, and the folder RegistrarLog writes to.
     ''' </summary>

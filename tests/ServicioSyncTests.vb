@@ -29,13 +29,17 @@ Public Class ServicioSyncTests
         Dim existente As JToken = pedidos(1).DeepClone()
         existente("tipofac") = "A" : existente("numerod") = "00000101"
         pedidos.Add(existente)
+        ' A service line after the exempt product P002 takes nothing from it.
+        Dim flete As JToken = pedidos(1)("items")(0).DeepClone()
+        flete("codprod") = "S001" : flete("EsServ") = "1"
+        CType(pedidos(1)("items"), JArray).Add(flete)
         File.WriteAllText(Path.Combine(carpetaWeb, "pedidos.json"), pedidos.ToString())
 
         Invocar(servicio, "DownloadPedidosWs")
         Assert.Equal("CLIENTE WEB", Valor(cadena, "SELECT Descrip FROM SACLIE WHERE CodClie = 'C100'"))
         Assert.Equal(2L, Valor(cadena, "SELECT count(*) FROM SAFACT WHERE NumeroD IN ('W0001','W0002')"))
         Assert.Equal("P001 3", Valor(cadena, "SELECT CodItem || ' ' || Cantidad FROM SAITEMFAC WHERE TipoFac = 'E' AND NumeroD = 'W0001'"))
-        Assert.Equal(1L, Valor(cadena, "SELECT count(*) FROM SAITEMFAC WHERE TipoFac = 'F' AND NumeroD = 'W0002'"))
+        Assert.Equal("P002 1 80|S001 0 0", Valor(cadena, "SELECT group_concat(CodItem || ' ' || EsExento || ' ' || ExistAnt, '|') FROM SAITEMFAC WHERE TipoFac = 'F' AND NumeroD = 'W0002'"))
         Assert.Equal(3.0, CDbl(Valor(cadena, "SELECT Compro FROM SAPROD WHERE CodProd = 'P001'")))
         Assert.Equal(3.0, CDbl(Valor(cadena, "SELECT CantCom FROM SAEXIS WHERE CodProd = 'P001' AND CodUbic = '01'")))
         Assert.Equal(0.0, CDbl(Valor(cadena, "SELECT Compro FROM SAPROD WHERE CodProd = 'P002'")))
@@ -46,8 +50,9 @@ Public Class ServicioSyncTests
 
         ' Confirmed orders are not served again; the one already in SAFACT still is.
         Invocar(servicio, "DownloadPedidosWs")
-        Assert.Equal(2L, Valor(cadena, "SELECT count(*) FROM SAITEMFAC WHERE NumeroD IN ('W0001','W0002')"))
+        Assert.Equal(3L, Valor(cadena, "SELECT count(*) FROM SAITEMFAC WHERE NumeroD IN ('W0001','W0002')"))
         Assert.Equal(2, Log(cadena).Where(Function(l) l = "DOCUMENTO YA EXISTE: 00000101").Count())
+        Assert.True(ConexionesLiberadas(ZenraBex.ModulePrincipal.varUrl))
     End Sub
 
     <Fact>
@@ -61,6 +66,11 @@ Public Class ServicioSyncTests
         Assert.Contains(Log(cadena), Function(l) l.StartsWith("PROBLEMAS AL CREAR W0001: no such table: SAITEMFAC"))
         Assert.DoesNotContain("WEB ACTUALIZADA", Log(cadena))
         Assert.Equal(2, JArray.Parse(New Net.WebClient().DownloadString(ZenraBex.ModulePrincipal.varUrl & "DownloadPedidosWs")).Count)
+        ' Nothing of the failed orders stays, so the next download tries them again whole.
+        Assert.Equal(0L, Valor(cadena, "SELECT count(*) FROM SAFACT WHERE NumeroD IN ('W0001','W0002')"))
+        Assert.Equal("0 0", Valor(cadena, "SELECT p.Compro || ' ' || e.CantCom FROM SAPROD p JOIN SAEXIS e ON e.CodProd = p.CodProd AND e.CodUbic = '01' WHERE p.CodProd = 'P001'"))
+        Invocar(servicio, "DownloadPedidosWs")
+        Assert.Equal(2, Log(cadena).Where(Function(l) l.StartsWith("PROBLEMAS AL CREAR W0001")).Count())
     End Sub
 
     ''' <summary>
@@ -82,6 +92,14 @@ Public Class ServicioSyncTests
         For Each t In tablas
             IxbeLioMonitor.BaseDatos.NonQuery("UPDATE " & t(0) & " SET " & t(1) & " = " & t(1), cadena)
         Next
+        ' While the web service cannot be reached, the queued rows stay.
+        Dim url As String = ZenraBex.ModulePrincipal.varUrl
+        ZenraBex.ModulePrincipal.varUrl = "http://127.0.0.1:1/"
+        For Each t In tablas
+            Invocar(servicio, "Upload_" & t(2))
+            Assert.NotEmpty(IxbeLioMonitor.BaseDatos.HacerQuery("SELECT * FROM " & t(3), cadena).Rows)
+        Next
+        ZenraBex.ModulePrincipal.varUrl = url
         For Each t In tablas
             Invocar(servicio, "Upload_" & t(2))
         Next
@@ -93,6 +111,7 @@ Public Class ServicioSyncTests
             Assert.Empty(IxbeLioMonitor.BaseDatos.HacerQuery("SELECT * FROM " & t(3), cadena).Rows)
             Assert.Contains("UPLOAD TABLA " & t(0), Log(cadena))
         Next
+        Assert.True(ConexionesLiberadas(url))
     End Sub
 
     <Fact>
@@ -104,13 +123,27 @@ Public Class ServicioSyncTests
         Directory.CreateDirectory(Path.Combine(carpetaWeb, "SaclieWs.json"))
         Invocar(servicio, "Upload_Saclie")
         Assert.StartsWith("TRY CATCH TABLA SACLIE - No se recibió SaclieWs", Log(cadena).Last())
+        Assert.NotEmpty(IxbeLioMonitor.BaseDatos.HacerQuery("SELECT * FROM DsPedSaClie", cadena).Rows)
 
         IxbeLioMonitor.BaseDatos.NonQuery("UPDATE SAEXIS SET Existen = 1", cadena)
         ZenraBex.ModulePrincipal.varUrl = "http://127.0.0.1:1/"
         Invocar(servicio, "Upload_Saexis")
         Assert.Contains("refused", Log(cadena).Last(), StringComparison.OrdinalIgnoreCase)
         Assert.Contains("TRY SAEXIS", File.ReadAllText(Path.Combine("C:", "IxbeLio", "Log_try.txt")))
-        Assert.Empty(IxbeLioMonitor.BaseDatos.HacerQuery("SELECT * FROM DsPedSaExis", cadena).Rows)
+        Assert.Equal(2, IxbeLioMonitor.BaseDatos.HacerQuery("SELECT * FROM DsPedSaExis", cadena).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub LasFacturasDelDiaLlevanSuNumeroFiscalYUnNombre()
+        Dim cadena As String = NuevaBase()
+        Dim carpetaWeb As String = ""
+        Dim servicio As Service1 = Preparar(cadena, NuevaWeb(carpetaWeb))
+        IxbeLioMonitor.BaseDatos.NonQuery("INSERT INTO SAFACT (TipoFac,NumeroD,NroUnico,CodEsta,CodUsua,CodVend,NumeroF,CodClie,Descrip,FechaE) VALUES ('A','00000102',2,'CAJA1','001','01','F0000042','C001',NULL,GETDATE())", cadena)
+        Invocar(servicio, "Upload_Safact")
+        Dim factura As JToken = Recibido(carpetaWeb, "SafactWs").Single()
+        Assert.Equal("F0000042", CStr(factura("Numerof")))
+        Assert.Equal("CONSUMIDOR FINAL", CStr(factura("Descrip")))
+        Assert.Equal("UPLOAD TABLA SAFACT", Log(cadena).Last())
     End Sub
 
 End Class

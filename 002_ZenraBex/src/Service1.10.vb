@@ -8,8 +8,8 @@ Partial Public Class Service1
     Inherits System.ServiceProcess.ServiceBase
 
     ''' <summary>
-    ''' Sube hasta 1000 cambios de la cola DsPedSsUsrs a SsusrsWs; cada fila sale de la cola al
-    ''' copiarse, antes del envío, como en las demás colas.
+    ''' Sube hasta 1000 cambios de la cola DsPedSsUsrs a SsusrsWs; las filas salen de la cola
+    ''' cuando el servicio web las acepta, como en las demás colas.
     ''' </summary>
     Private Sub Upload_Ssusrs()
         Dim dt As DataTable = BaseDatos.HacerQuery("SELECT TOP 1000 Id,CodUsua,Descrip,SData1,SData2,SData3,CodVend,Evento FROM DsPedSsUsrs ", CadenaConex)
@@ -19,9 +19,12 @@ Partial Public Class Service1
                 lista.Add(New SsusrsDetails With {.CodUsua = dt.Rows(i)("CodUsua"), .Descrip = dt.Rows(i)("Descrip"),
                           .SData1 = dt.Rows(i)("SData1"), .SData2 = dt.Rows(i)("SData2"), .SData3 = dt.Rows(i)("SData3"),
                           .CodVend = IIf(IsDBNull(dt.Rows(i)("CodVend")), "", dt.Rows(i)("CodVend")), .Evento = dt.Rows(i)("Evento")})
-                BaseDatos.NonQuery("DELETE DsPedSsUsrs WHERE Id=@Id", CadenaConex, New SqlParameter("@Id", dt.Rows(i)("Id")))
             Next
-            EnviarCola("SsusrsWs", "SSUSRS", JsonConvert.SerializeObject(lista))
+            If EnviarCola("SsusrsWs", "SSUSRS", JsonConvert.SerializeObject(lista)) Then
+                For Each fila As DataRow In dt.Rows
+                    BaseDatos.NonQuery("DELETE DsPedSsUsrs WHERE Id=@Id", CadenaConex, New SqlParameter("@Id", fila("Id")))
+                Next
+            End If
         End If
     End Sub 'TABLA SSUSRS
 
@@ -35,18 +38,22 @@ Partial Public Class Service1
             For i As Integer = 0 To dt.Rows.Count - 1
                 lista.Add(New SadepoDetails With {.CodUbic = dt.Rows(i)("CodUbic"), .Descrip = dt.Rows(i)("Descrip"),
                           .Activo = dt.Rows(i)("Activo"), .Evento = dt.Rows(i)("Evento")})
-                BaseDatos.NonQuery("DELETE DsPedSaDepo WHERE Id=@Id", CadenaConex, New SqlParameter("@Id", dt.Rows(i)("Id")))
             Next
-            EnviarCola("SadepoWs", "SADEPO", JsonConvert.SerializeObject(lista))
+            If EnviarCola("SadepoWs", "SADEPO", JsonConvert.SerializeObject(lista)) Then
+                For Each fila As DataRow In dt.Rows
+                    BaseDatos.NonQuery("DELETE DsPedSaDepo WHERE Id=@Id", CadenaConex, New SqlParameter("@Id", fila("Id")))
+                Next
+            End If
         End If
     End Sub 'TABLA SADEPO
 
     ''' <summary>
     ''' Envía el JSON al servicio web y deja en IxbeLio_Log la respuesta: la subida aceptada, el
-    ''' mensaje del servicio o el texto de la excepción.
+    ''' mensaje del servicio o el texto de la excepción. True si el servicio aceptó las filas.
     ''' </summary>
-    Private Sub EnviarCola(ByVal servicio As String, ByVal tabla As String, ByVal json As String)
+    Private Function EnviarCola(ByVal servicio As String, ByVal tabla As String, ByVal json As String) As Boolean
         Dim texto As String
+        Dim aceptado As Boolean = False
         Try
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
             Dim datos As Byte() = New Text.UTF8Encoding().GetBytes(json)
@@ -59,12 +66,17 @@ Partial Public Class Service1
             Using st As Stream = request.GetRequestStream()
                 st.Write(datos, 0, datos.Length)
             End Using
-            Dim respuesta As JObject = JObject.Parse(New StreamReader(request.GetResponse().GetResponseStream()).ReadToEnd())
-            texto = If(CStr(respuesta("success")) = "COD_000", "UPLOAD TABLA " & tabla, respuesta("mensaje").ToString())
+            Dim respuesta As JObject
+            Using r As WebResponse = request.GetResponse()
+                respuesta = JObject.Parse(New StreamReader(r.GetResponseStream()).ReadToEnd())
+            End Using
+            aceptado = CStr(respuesta("success")) = "COD_000"
+            texto = If(aceptado, "UPLOAD TABLA " & tabla, respuesta("mensaje").ToString())
         Catch ex As Exception
             texto = ex.Message
         End Try
         BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", texto), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
-    End Sub
+        Return aceptado
+    End Function
 
 End Class

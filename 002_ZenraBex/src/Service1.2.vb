@@ -100,9 +100,6 @@ Partial Public Class Service1
                     .UnidCom = dtExis.Rows(i)("UnidCom"),
                     .Evento = dtExis.Rows(i)("Evento")
                 })
-                ' The queue row is deleted here, while the batch is built and before the POST, so
-                ' the catch below only logs and does not put rows back.
-                BaseDatos.NonQuery("DELETE DsPedSaExis WHERE Id='" & dtExis.Rows(i)("Id") & "' ", CadenaConex)
             Next
             Dim json As String = JsonConvert.SerializeObject(list)
             Try
@@ -128,10 +125,16 @@ Partial Public Class Service1
                 ' The whole body must be one JSON object. Anything else makes JObject.Parse throw,
                 ' and the catch logs the message.
                 Dim objJsonPP As JObject = JObject.Parse((New StreamReader(httpresponsePP.GetResponseStream)).ReadToEnd)
+                httpresponsePP.Close()
                 ' Only the exact string "COD_000" in "success" counts as success. If the error
                 ' reply has no "mensaje", the ToString call throws and the catch logs that
                 ' instead.
                 If CStr(objJsonPP.Item("success")) = "COD_000" Then
+                    ' The queue rows leave DsPedSaExis only once the web service has taken them; after
+                    ' an error reply or a failed POST they stay for the next run.
+                    For i As Integer = 0 To dtExis.Rows.Count - 1
+                        BaseDatos.NonQuery("DELETE DsPedSaExis WHERE Id='" & dtExis.Rows(i)("Id") & "' ", CadenaConex)
+                    Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAEXIS' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(objJsonPP.Item("mensaje").ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
@@ -165,9 +168,6 @@ Partial Public Class Service1
                     .Puesto = dtProd.Rows(i)("Puesto"),
                     .Evento = dtProd.Rows(i)("Evento")
                 })
-                ' The queue row is deleted before the upload, so a failed POST leaves these
-                ' records only in the log message.
-                BaseDatos.NonQuery("DELETE DsPedSaProd01 WHERE Id='" & dtProd.Rows(i)("Id") & "' ", CadenaConex)
             Next
             Dim json As String = JsonConvert.SerializeObject(list)
             Try
@@ -189,7 +189,12 @@ Partial Public Class Service1
                 ' The same response rules as the stock upload apply: a JSON object, "COD_000" for
                 ' success, otherwise "mensaje" is logged.
                 Dim objJsonPP As JObject = JObject.Parse((New StreamReader(httpresponsePP.GetResponseStream)).ReadToEnd)
+                httpresponsePP.Close()
                 If CStr(objJsonPP.Item("success")) = "COD_000" Then
+                    ' As in the stock upload, the queue rows leave only once the batch is accepted.
+                    For i As Integer = 0 To dtProd.Rows.Count - 1
+                        BaseDatos.NonQuery("DELETE DsPedSaProd01 WHERE Id='" & dtProd.Rows(i)("Id") & "' ", CadenaConex)
+                    Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAPROD_01' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(objJsonPP.Item("mensaje").ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
@@ -225,9 +230,6 @@ Partial Public Class Service1
                     .EsVenta = dtServ.Rows(i)("EsVenta"),
                     .Evento = dtServ.Rows(i)("Evento")
                 })
-                ' The queue row is deleted before the upload, so a failed POST leaves these
-                ' records only in the log message.
-                BaseDatos.NonQuery("DELETE DsPedSaServ WHERE Id='" & dtServ.Rows(i)("Id") & "' ", CadenaConex)
             Next
             Dim json As String = JsonConvert.SerializeObject(list)
             Try
@@ -247,7 +249,11 @@ Partial Public Class Service1
                 postreqstream.Close()
                 Dim httpresponsePP As HttpWebResponse = httpRequestPP.GetResponse()
                 Dim objJsonPP As JObject = JObject.Parse((New StreamReader(httpresponsePP.GetResponseStream)).ReadToEnd)
+                httpresponsePP.Close()
                 If CStr(objJsonPP.Item("success")) = "COD_000" Then
+                    For i As Integer = 0 To dtServ.Rows.Count - 1
+                        BaseDatos.NonQuery("DELETE DsPedSaServ WHERE Id='" & dtServ.Rows(i)("Id") & "' ", CadenaConex)
+                    Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SASERV' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(objJsonPP.Item("mensaje").ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
@@ -272,9 +278,6 @@ Partial Public Class Service1
                     .Activo = dtVend.Rows(i)("Activo"),
                     .Evento = dtVend.Rows(i)("Evento")
                 })
-                ' The queue row is deleted before the upload, so a failed POST leaves these
-                ' records only in the log message.
-                BaseDatos.NonQuery("DELETE DsPedSaVend WHERE Id='" & dtVend.Rows(i)("Id") & "' ", CadenaConex)
             Next
             Dim json As String = JsonConvert.SerializeObject(list)
             Try
@@ -294,7 +297,11 @@ Partial Public Class Service1
                 postreqstream.Close()
                 Dim httpresponsePP As HttpWebResponse = httpRequestPP.GetResponse()
                 Dim objJsonPP As JObject = JObject.Parse((New StreamReader(httpresponsePP.GetResponseStream)).ReadToEnd)
+                httpresponsePP.Close()
                 If CStr(objJsonPP.Item("success")) = "COD_000" Then
+                    For i As Integer = 0 To dtVend.Rows.Count - 1
+                        BaseDatos.NonQuery("DELETE DsPedSaVend WHERE Id='" & dtVend.Rows(i)("Id") & "' ", CadenaConex)
+                    Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAVEND' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(objJsonPP.Item("mensaje").ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)

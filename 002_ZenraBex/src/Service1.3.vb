@@ -18,8 +18,7 @@ Partial Public Class Service1
     ''' </summary>
     Private Sub Upload_Sapart()
 
-        ' Exceptions outside the inner Try, such as a failing query or delete, end the call
-        ' without any log entry.
+        ' Exceptions outside the inner Try, such as a failing query, are logged by the outer Catch.
         Try
 
         Dim vTabla As New DataTable
@@ -35,12 +34,6 @@ Partial Public Class Service1
                 jsonSapart.Add(New SapartDetails With {.Serial = LicSaint, .CodProd = vTabla.Rows(i).Item("CodProd"), .NroUnico = vTabla.Rows(i).Item("NroUnico"), .CodAlte = vTabla.Rows(i).Item("CodAlte"),
                      .Cantidad = vTabla.Rows(i).Item("Cantidad"), .EsUnid = vTabla.Rows(i).Item("EsUnid"), .EsServ = vTabla.Rows(i).Item("EsServ"),
                 .EsFijo = vTabla.Rows(i).Item("EsFijo"), .Evento = vTabla.Rows(i).Item("Evento")})
-
-                ' Each queue row is deleted right after it is read, before anything is posted. If
-                ' the request below fails, these rows are already gone and only the error text
-                ' reaches IxbeLio_Log. Single quotes in Id are doubled so the literal stays
-                ' closed.
-                BaseDatos.NonQuery("DELETE DsPedSaPart WHERE Id='" & vTabla.Rows(i).Item("Id").ToString.Replace("'", "''") & "' ", CadenaConex)
             Next
 
             Dim myJson As String = (Newtonsoft.Json.JsonConvert.SerializeObject(jsonSapart))
@@ -71,12 +64,18 @@ Partial Public Class Service1
                 Dim responseString = response.GetResponseStream()
                 Dim srRequest As New StreamReader(responseString)
                 Dim NuevoResultado = srRequest.ReadToEnd
+                response.Close()
                 Dim nresult As New JObject
                 nresult = JObject.Parse(NuevoResultado)
                 ' The code is looked up by the key "success". Any other value, or a missing key,
                 ' is logged as a failure.
                 If nresult.Item("success") = "COD_000" Then
-
+                    ' Each queue row leaves DsPedSaPart only once the web service has taken the batch;
+                    ' after an error reply or a failed request the rows stay for the next run.
+                    ' Single quotes in Id are doubled so the literal stays closed.
+                    For i As Integer = 0 To vTabla.Rows.Count - 1
+                        BaseDatos.NonQuery("DELETE DsPedSaPart WHERE Id='" & vTabla.Rows(i).Item("Id").ToString.Replace("'", "''") & "' ", CadenaConex)
+                    Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAPART' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
                     ' If the reply has no "mensaje", the ToString call throws and the Catch below
@@ -92,7 +91,7 @@ Partial Public Class Service1
         End If
 
         Catch ex As Exception
-
+            BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
         End Try
 
     End Sub
@@ -117,10 +116,6 @@ Partial Public Class Service1
                         .Telef = IIf(IsDBNull(vTabla.Rows(i).Item("Telef")) = True, "", vTabla.Rows(i).Item("Telef")), .CodZona = IIf(IsDBNull(vTabla.Rows(i).Item("CodZona")) = True, "", vTabla.Rows(i).Item("CodZona")),
                     .CodVend = IIf(IsDBNull(vTabla.Rows(i).Item("CodVend")) = True, "", vTabla.Rows(i).Item("CodVend")),
                         .Evento = vTabla.Rows(i).Item("Evento")})
-
-                ' Same order as in Upload_Sapart: the row leaves DsPedSaClie before the post, so a
-                ' failed post does not put it back.
-                BaseDatos.NonQuery("DELETE DsPedSaClie WHERE Id='" & vTabla.Rows(i).Item("Id").ToString.Replace("'", "''") & "' ", CadenaConex)
             Next
 
             Dim myJson As String = (Newtonsoft.Json.JsonConvert.SerializeObject(jsonClientes))
@@ -148,6 +143,7 @@ Partial Public Class Service1
                 ' ReadLine takes only the first line, so the reply must be JSON on one line. A
                 ' body spread over several lines fails to parse.
                 result = srRequest.ReadLine
+                response.Close()
                 Dim r(110) As Object, nlist As List(Of JToken)
                 nlist = New List(Of JToken)(JObject.Parse(result).Children)
                 Dim puntero As Integer = 0
@@ -165,6 +161,10 @@ Partial Public Class Service1
                     Case "COD_000"
 
                         'Actualizacion exitosa
+                        ' Same rule as in Upload_Sapart: the rows leave DsPedSaClie only now.
+                        For i As Integer = 0 To vTabla.Rows.Count - 1
+                            BaseDatos.NonQuery("DELETE DsPedSaClie WHERE Id='" & vTabla.Rows(i).Item("Id").ToString.Replace("'", "''") & "' ", CadenaConex)
+                        Next
                         BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SACLIE','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
                     Case "CODE_000"
@@ -194,10 +194,6 @@ Partial Public Class Service1
                 jsonClientes.Add(New Saclie10Details With {.CodClie = vTabla.Rows(i).Item("CodClie"), .addPedido = vTabla.Rows(i).Item("addPedido"),
                         .Limite = vTabla.Rows(i).Item("Limite"),
                         .Evento = vTabla.Rows(i).Item("Evento")})
-
-                ' The row leaves DsPedSaClie10 before the post; a failed post does not put it
-                ' back.
-                BaseDatos.NonQuery("DELETE DsPedSaClie10 WHERE Id='" & vTabla.Rows(i).Item("Id").ToString.Replace("'", "''") & "' ", CadenaConex)
             Next
 
             Dim myJson As String = (Newtonsoft.Json.JsonConvert.SerializeObject(jsonClientes))
@@ -224,6 +220,7 @@ Partial Public Class Service1
                 Dim result As String
                 ' Only the first line of the reply is parsed.
                 result = srRequest.ReadLine
+                response.Close()
                 Dim r(110) As Object, nlist As List(Of JToken)
                 nlist = New List(Of JToken)(JObject.Parse(result).Children)
                 Dim puntero As Integer = 0
@@ -240,6 +237,9 @@ Partial Public Class Service1
                     Case "COD_000"
 
                         'Actualizacion exitosa
+                        For i As Integer = 0 To vTabla.Rows.Count - 1
+                            BaseDatos.NonQuery("DELETE DsPedSaClie10 WHERE Id='" & vTabla.Rows(i).Item("Id").ToString.Replace("'", "''") & "' ", CadenaConex)
+                        Next
                         BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SACLIE_10','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
                     Case "CODE_000"

@@ -12,9 +12,9 @@ Partial Public Class Service1
 
 #Region "UPLOAD TABLA SAPROD"
     ''' <summary>
-    ''' Sends up to 1000 rows of DsPedSaProd, in Id order, to the SaprodWs endpoint. Each row is
-    ''' deleted as soon as it is added to the list, so whatever the POST's outcome, the next run
-    ''' starts from the next 1000 Ids.
+    ''' Sends up to 1000 rows of DsPedSaProd, in Id order, to the SaprodWs endpoint. The rows are
+    ''' deleted only once the web service answers COD_000, so after a failed POST the next run
+    ''' sends the same rows again.
     ''' </summary>
     Private Sub Upload_Saprod()
 
@@ -29,8 +29,8 @@ Partial Public Class Service1
             For i As Integer = 0 To DtSaprod.Rows.Count - 1
                 ' Only the text columns wrapped in IIf are mapped from DBNull to an empty string;
                 ' the others are assigned as read. CStr throws on a DBNull CodProd, and this loop
-                ' runs outside the Try, so such a row ends the method unlogged after earlier rows
-                ' were already deleted.
+                ' runs outside the Try, so such a row ends the method unlogged, before any row is
+                ' deleted.
                 ListaPedidos.Add(New SaprodDetails() With {
                     .CodProd = CStr(DtSaprod.Rows(i)("CodProd")),
                     .Descrip = IIf(IsDBNull(DtSaprod.Rows(i)("Descrip")), "", DtSaprod.Rows(i)("Descrip")),
@@ -79,8 +79,6 @@ Partial Public Class Service1
                     .DiasTole = DtSaprod.Rows(i)("DiasTole"),
                     .Evento = DtSaprod.Rows(i)("Evento")
                 })
-                ' Doubling single quotes keeps the Id inside the SQL string literal.
-                NonQuery("DELETE DsPedSaProd WHERE Id='" & Replace(CStr(DtSaprod.Rows(i)("Id")), "'", "''") & "' ", CadenaConex)
             Next
 
             Dim JSON As String = JsonConvert.SerializeObject(ListaPedidos)
@@ -120,6 +118,7 @@ Partial Public Class Service1
                 ' Only the first line is read, so the reply must be a single-line JSON object.
                 ' Anything else makes JObject.Parse throw, and the Catch logs that.
                 Dim tstr As String = reader.ReadLine()
+                respuesta.Close()
 
                 ' The array holds 111 slots (indexes 0 to 110). A reply with more top-level
                 ' properties throws IndexOutOfRangeException, which also ends in the Catch.
@@ -140,8 +139,12 @@ Partial Public Class Service1
                 ' the result code and the second, when present, is its message.
                 Dim CodResp As String = arr(0)
 
-                ' COD_000 records a successful upload.
+                ' COD_000 records a successful upload, and only then do the sent rows leave the
+                ' queue. Doubling single quotes keeps the Id inside the SQL string literal.
                 If CodResp = "COD_000" Then
+                    For i As Integer = 0 To DtSaprod.Rows.Count - 1
+                        NonQuery("DELETE DsPedSaProd WHERE Id='" & Replace(CStr(DtSaprod.Rows(i)("Id")), "'", "''") & "' ", CadenaConex)
+                    Next
                     HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAPROD','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 End If
 
@@ -218,6 +221,7 @@ Partial Public Class Service1
                 respuesta = request.GetResponse()
                 reader = New StreamReader(respuesta.GetResponseStream())
                 Dim tstr As String = reader.ReadLine()
+                respuesta.Close()
 
                 Dim arr(110) As Object
                 Dim cont As Integer
@@ -299,6 +303,7 @@ Partial Public Class Service1
                 respuesta = request.GetResponse()
                 reader = New StreamReader(respuesta.GetResponseStream())
                 Dim tstr As String = reader.ReadLine()
+                respuesta.Close()
 
                 Dim arr(110) As Object
                 Dim cont As Integer

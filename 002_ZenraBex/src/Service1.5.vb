@@ -12,8 +12,8 @@ Partial Public Class Service1
     Inherits ServiceBase
 
     ''' <summary>
-    ''' Sends up to 1000 rows of DsPedSaTaxPrd to the SataxprdWs endpoint as one JSON array. Each
-    ''' row is deleted locally as soon as it is copied, and the outcome is written to
+    ''' Sends up to 1000 rows of DsPedSaTaxPrd to the SataxprdWs endpoint as one JSON array. The
+    ''' rows are deleted locally once the service answers COD_000, and the outcome is written to
     ''' IxbeLio_Log. If the table is empty, nothing is sent or logged.
     ''' </summary>
     Private Sub Upload_Sataxprd()
@@ -36,10 +36,6 @@ Partial Public Class Service1
                                                   .Monto = dt.Rows(i).Item("Monto"),
                                                   .EsPorct = dt.Rows(i).Item("EsPorct"),
                                                   .Evento = dt.Rows(i).Item("Evento")})
-                ' The delete runs inside the read loop, before the POST. Once the loop ends, the
-                ' batch exists only in the details list. The catch below logs the error but puts
-                ' no rows back.
-                BaseDatos.NonQuery("DELETE " & "DsPedSaTaxPrd WHERE Id='" & Replace(dt.Rows(i).Item("Id").ToString(), "'", "''") & "' ", CadenaConex)
             Next
 
             strjson = JsonConvert.SerializeObject(details)
@@ -73,6 +69,7 @@ Partial Public Class Service1
                 response = myRequest.GetResponse
 
                 Dim result = New StreamReader(response.GetResponseStream()).ReadLine
+                response.Close()
 
                 Dim item As String
                 Dim myarray(110) As Object
@@ -95,9 +92,13 @@ Partial Public Class Service1
                 ' property is read as the message.
                 item = CStr(myarray(0))
 
-                ' "COD_000" logs a success row and "CODE_000" logs the service's error text. Any
-                ' other status writes no log row at all.
+                ' "COD_000" deletes the sent rows and logs a success row, and "CODE_000" logs the
+                ' service's error text. Any other status writes no log row at all, and the rows
+                ' stay queued.
                 If item = "COD_000" Then
+                    For i = 0 To dt.Rows.Count - 1
+                        BaseDatos.NonQuery("DELETE " & "DsPedSaTaxPrd WHERE Id='" & Replace(dt.Rows(i).Item("Id").ToString(), "'", "''") & "' ", CadenaConex)
+                    Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "UPLOAD TABLA SATAXPRD" & "','" &
                                      Format(Date.Now(), "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
@@ -144,9 +145,6 @@ Partial Public Class Service1
                                                   .Monto = dt.Rows(i).Item("Monto"),
                                                   .EsPorct = dt.Rows(i).Item("EsPorct"),
                                                   .Evento = dt.Rows(i).Item("Evento")})
-                ' The row is removed before the upload runs, so a failed POST leaves it deleted
-                ' and recorded only in the log.
-                BaseDatos.NonQuery("DELETE " & "DsPedSaTaxSrv WHERE Id='" & Replace(dt.Rows(i).Item("Id").ToString(), "'", "''") & "' ", CadenaConex)
             Next
             strjson = JsonConvert.SerializeObject(details)
 
@@ -176,6 +174,7 @@ Partial Public Class Service1
                 response = myRequest.GetResponse
 
                 Dim result = New StreamReader(response.GetResponseStream()).ReadLine
+                response.Close()
 
                 Dim item As String
                 Dim myarray(110) As Object
@@ -194,6 +193,9 @@ Partial Public Class Service1
                 item = CStr(myarray(0))
 
                 If item = "COD_000" Then
+                    For i = 0 To dt.Rows.Count - 1
+                        BaseDatos.NonQuery("DELETE " & "DsPedSaTaxSrv WHERE Id='" & Replace(dt.Rows(i).Item("Id").ToString(), "'", "''") & "' ", CadenaConex)
+                    Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "UPLOAD TABLA SATAXSRV" & "','" &
                                          Format(Date.Now(), "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
@@ -248,8 +250,6 @@ Partial Public Class Service1
                                                      .DEsComi = If(dt.Columns.Contains("DEsComi"), dt.Rows(i).Item("DEsComi"), False),
                                                      .TipoIns = dt.Rows(i).Item("TipoIns"),
                                                      .Evento = dt.Rows(i).Item("Evento")})
-                ' The row is deleted here, before the upload, as in the other tables.
-                BaseDatos.NonQuery("DELETE " & "DsPedSaInsta WHERE Id='" & Replace(dt.Rows(i).Item("Id").ToString(), "'", "''") & "' ", CadenaConex)
             Next
             strjson = JsonConvert.SerializeObject(details)
 
@@ -276,6 +276,7 @@ Partial Public Class Service1
                 response = myRequest.GetResponse
 
                 Dim result = New StreamReader(response.GetResponseStream()).ReadLine()
+                response.Close()
 
                 Dim item As String
                 Dim myarray(110) As Object
@@ -292,6 +293,11 @@ Partial Public Class Service1
                 item = CStr(myarray(0))
 
                 If item = "COD_000" Then
+                    ' The rows leave the queue only once the service has taken them, as in the
+                    ' other tables.
+                    For i = 0 To dt.Rows.Count - 1
+                        BaseDatos.NonQuery("DELETE " & "DsPedSaInsta WHERE Id='" & Replace(dt.Rows(i).Item("Id").ToString(), "'", "''") & "' ", CadenaConex)
+                    Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "UPLOAD TABLA SAINSTA" & "','" &
                                          Format(Date.Now(), "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
@@ -348,8 +354,6 @@ Partial Public Class Service1
                                                     .SaldoOrg = dt.Rows(i).Item("SaldoOrg"),
                                                     .SaldoAct = dt.Rows(i).Item("SaldoAct"),
                                                     .Evento = dt.Rows(i).Item("Evento")})
-                ' The delete happens before the POST, as in the other tables.
-                BaseDatos.NonQuery("DELETE " & "DsPedSaaCxC WHERE Id='" & Replace(dt.Rows(i).Item("Id").ToString(), "'", "''") & "' ", CadenaConex)
             Next
 
             strjson = JsonConvert.SerializeObject(details)
@@ -380,9 +384,14 @@ Partial Public Class Service1
                 ' The whole body is read, so unlike the other uploads, multi-line JSON is
                 ' accepted.
                 Dim result As JObject = JObject.Parse(New StreamReader(response.GetResponseStream()).ReadToEnd())
+                response.Close()
                 ' If "success" is missing, item is Nothing and the Else branch runs.
                 Dim item As String = CStr(result("success"))
                 If item = "COD_000" Then
+                    ' The delete happens once the POST is accepted, as in the other tables.
+                    For i = 0 To dt.Rows.Count - 1
+                        BaseDatos.NonQuery("DELETE " & "DsPedSaaCxC WHERE Id='" & Replace(dt.Rows(i).Item("Id").ToString(), "'", "''") & "' ", CadenaConex)
+                    Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "UPLOAD TABLA SAACXC" & "' ,'" &
                                              Format(Date.Now(), "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 

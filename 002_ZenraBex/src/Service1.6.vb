@@ -30,6 +30,7 @@ Partial Public Class Service1
             Dim stream2 As Stream = request2.GetResponse().GetResponseStream()
             Dim reader As StreamReader = New StreamReader(stream2)
             Dim text2 As String = reader.ReadLine()
+            reader.Close()
 
             Dim obj As Object
             obj = JsonConvert.DeserializeObject(Of Object)(text2)
@@ -214,6 +215,7 @@ Partial Public Class Service1
             Dim stream2 As Stream = request2.GetResponse().GetResponseStream()
             Dim reader As StreamReader = New StreamReader(stream2)
             Dim text2 As String = reader.ReadLine()
+            reader.Close()
 
             Dim obj As Object
             obj = JsonConvert.DeserializeObject(Of Object)(text2)
@@ -314,6 +316,7 @@ Partial Public Class Service1
             Dim stream2 As Stream = request2.GetResponse().GetResponseStream()
             Dim reader As StreamReader = New StreamReader(stream2)
             Dim text2 As String = reader.ReadLine()
+            reader.Close()
 
             Dim obj As Object
             obj = JsonConvert.DeserializeObject(Of Object)(text2)
@@ -332,7 +335,7 @@ Partial Public Class Service1
                 CodAlte = root2.SelectToken("CodAlte")
                 CodProd = root2.SelectToken("CodProd")
 
-                If HacerQuery("SELECT * from SACODBAR WHERE CodProd = '" + ComillasSql(CodProd) + "' ", CadenaConex).Rows.Count = 0 Then
+                If HacerQuery("SELECT * from SACODBAR WHERE CodAlte = '" + ComillasSql(CodAlte) + "' ", CadenaConex).Rows.Count = 0 Then
 
                     NonQuery("INSERT INTO SACODBAR (CodAlte,CodProd) VALUES ('" + ComillasSql(CodAlte) + "','" + ComillasSql(CodProd) + "')", CadenaConex)
 

@@ -29,6 +29,7 @@ Partial Public Class Service1
             Dim reader As New StreamReader(dataStream)
             Dim responseFromServer As Object
             responseFromServer = JsonConvert.DeserializeObject(Of Object)(reader.ReadLine)
+            reader.Close()
 
             Dim CodUsuario As String = ""
             Dim CodCliente As String = ""
@@ -198,10 +199,16 @@ Partial Public Class Service1
                             Dim Descto As Double = 0
                             Dim Sigue As Boolean = True
                             Dim Falla As String = ""
+                            Dim Comprometidos As New List(Of JObject)
 
 
                             For Each item2 In aItems
                                 Nro = Nro + 1
+                                ' Each line starts from the defaults, so a service line or a product missing
+                                ' from SAPROD takes nothing from the line before it.
+                                EsExento = "0"
+                                DEsLote = "0"
+                                Existen = 0
                                 Dim JItems As JObject = JObject.Parse(item2.ToString)
                                 CodProd = CType(JItems.SelectToken("codprod"), String)
                                 CodUbic = CType(JItems.SelectToken("codubic"), String)
@@ -263,6 +270,7 @@ Partial Public Class Service1
                                                 Dim resActualizar As Boolean = BaseDatos.NonQuery("UPDATE SAPROD SET Compro = (Compro+'" & Replace(CStr(Cantidad), ",", ".") & "') WHERE CodProd = '" & CodProd & "' ", CadenaConex)
                                                 Dim resActualizar2 As Boolean = BaseDatos.NonQuery("UPDATE SAEXIS SET CantCom = (CantCom+'" & Replace(CStr(Cantidad), ",", ".") & "') WHERE CodProd = '" & CodProd & "' AND CodUbic = '" & CodUbic & "' ", CadenaConex)
                                             End If
+                                            Comprometidos.Add(JItems)
 
                                         End If
                                     End If
@@ -283,6 +291,19 @@ Partial Public Class Service1
                                 Call confirmacion(tipofac, numerod)
 
                             Else
+                                ' A failed order leaves nothing behind: its stock commitments, lines and header
+                                ' are undone, so the next download creates it again whole.
+                                For Each Linea As JObject In Comprometidos
+                                    Dim Unidades As Boolean = CStr(Linea("esunid")) = "1"
+                                    Dim Cant As Double = CType(Linea("cantidad"), Double)
+                                    BaseDatos.NonQuery("UPDATE SAEXIS SET UnidCom = UnidCom - @Unid, CantCom = CantCom - @Cant WHERE CodProd = @CodProd AND CodUbic = @CodUbic", CadenaConex,
+                                                       New SqlClient.SqlParameter("@Unid", If(Unidades, Cant, 0)), New SqlClient.SqlParameter("@Cant", If(Unidades, 0, Cant)),
+                                                       New SqlClient.SqlParameter("@CodProd", CStr(Linea("codprod"))), New SqlClient.SqlParameter("@CodUbic", CStr(Linea("codubic"))))
+                                    If Not Unidades Then BaseDatos.NonQuery("UPDATE SAPROD SET Compro = Compro - @Cant WHERE CodProd = @CodProd", CadenaConex, New SqlClient.SqlParameter("@Cant", Cant), New SqlClient.SqlParameter("@CodProd", CStr(Linea("codprod"))))
+                                Next
+                                For Each Tabla As String In {"SAITEMFAC", "SAFACT"}
+                                    BaseDatos.NonQuery("DELETE FROM " & Tabla & " WHERE TipoFac = @TipoFac AND NumeroD = @NumeroD", CadenaConex, New SqlClient.SqlParameter("@TipoFac", CStr(JResult("tipofac"))), New SqlClient.SqlParameter("@NumeroD", CStr(JResult("numerod"))))
+                                Next
                                 Dim DTLog2 As DataTable = BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('PROBLEMAS AL CREAR " & numerod & ": " & Replace(Falla, "'", "''") & "'  ,'" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
                             End If

@@ -50,6 +50,7 @@ Partial Public Class Service1
         Dim objreader As New StreamReader(objstream)
         ' Only the first line of the response is read, so the JSON must arrive on a single line.
         contenidoweb = objreader.ReadLine()
+        objreader.Close()
         ' Holds the response's property values in order, with 111 slots; a response with more
         ' properties throws, and the Catch logs it.
         Dim dfxf(110)
@@ -119,14 +120,11 @@ Partial Public Class Service1
                 }
                 myList.Add(x)
 
-                ' Each row is deleted as soon as it is copied, before the upload. A failed POST or
-                ' a blank serial is only logged or skipped, and the rows are not restored.
-                NonQuery("DELETE DsPedSaConf WHERE Id='" & dtsaconf.Rows(i)("Id").ToString().Replace("'", "''") & "' ", CadenaConex)
-
             Next
 
-            ' Only the first row's serial decides whether the batch is sent.
-            If Not IsNothing(dtsaconf.Rows(0)("NroSerial")) And Not IsDBNull(dtsaconf.Rows(0)("NroSerial")) And dtsaconf.Rows(0)("NroSerial") <> "" Then
+            ' Only the first row's serial decides whether the batch is sent. With a blank serial,
+            ' or after a failed POST, the rows stay queued.
+            If Not IsNothing(dtsaconf.Rows(0)("NroSerial")) AndAlso Not IsDBNull(dtsaconf.Rows(0)("NroSerial")) AndAlso dtsaconf.Rows(0)("NroSerial") <> "" Then
 
                 Dim JSONString = JsonConvert.SerializeObject(myList)
 
@@ -160,7 +158,12 @@ Partial Public Class Service1
                     Dim httpResponse As HttpWebResponse = CType(peticion.GetResponse(), HttpWebResponse)
                     Dim lector As New StreamReader(httpResponse.GetResponseStream())
                     Dim myResult As String = lector.ReadToEnd()
+                    httpResponse.Close()
 
+                    ' The rows leave the queue once the POST has been answered.
+                    For i As Integer = 0 To dtsaconf.Rows.Count - 1
+                        NonQuery("DELETE DsPedSaConf WHERE Id='" & dtsaconf.Rows(i)("Id").ToString().Replace("'", "''") & "' ", CadenaConex)
+                    Next
                     HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "UPLOAD TABLA SACONF" & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
                 Catch ex As Exception
@@ -196,21 +199,21 @@ Partial Public Class Service1
 
             For i As Integer = 0 To dtsafact.Rows.Count - 1
 
-                ' A blank customer name is sent as CONSUMIDOR FINAL.
-                If String.IsNullOrEmpty(dtsafact.Rows(i)("Descrip")) Then
+                ' A blank or null customer name is sent as CONSUMIDOR FINAL.
+                If IsDBNull(dtsafact.Rows(i)("Descrip")) OrElse String.IsNullOrEmpty(dtsafact.Rows(i)("Descrip")) Then
                     descrip = "CONSUMIDOR FINAL"
                 Else
                     descrip = dtsafact.Rows(i)("Descrip")
                 End If
 
-                ' A null Factor and a CodClie of "0" are both sent as "0000".
+                ' A null Factor and a null or "0" CodClie are all sent as "0000"; a null NumeroF as "".
                 Dim x As New SafactDetails With {
                     .Tipofac = dtsafact.Rows(i)("TipoFac"),
                     .Numerod = dtsafact.Rows(i)("NumeroD"),
                     .Nrounico = dtsafact.Rows(i)("NroUnico"),
-                    .Numerof = dtsafact.Rows(i)("NumeroD"),
+                    .Numerof = IIf(IsDBNull(dtsafact.Rows(i)("NumeroF")), "", dtsafact.Rows(i)("NumeroF")),
                     .Factor = IIf(IsDBNull(dtsafact.Rows(i)("Factor")), "0000", dtsafact.Rows(i)("Factor")),
-                    .Codclie = IIf(dtsafact.Rows(i)("CodClie") = "0", "0000", dtsafact.Rows(i)("CodClie")),
+                    .Codclie = IIf(IsDBNull(dtsafact.Rows(i)("CodClie")) OrElse dtsafact.Rows(i)("CodClie") = "0", "0000", dtsafact.Rows(i)("CodClie")),
                     .Descrip = descrip,
                     .Monto = dtsafact.Rows(i)("Monto"),
                     .Mtotax = dtsafact.Rows(i)("MtoTax"),
@@ -265,6 +268,7 @@ Partial Public Class Service1
                 Dim httpResponse As HttpWebResponse = CType(peticion.GetResponse(), HttpWebResponse)
                 Dim lector As New StreamReader(httpResponse.GetResponseStream())
                 Dim myResult As String = lector.ReadToEnd()
+                httpResponse.Close()
 
                 Dim respuesta = JObject.Parse(myResult)
 

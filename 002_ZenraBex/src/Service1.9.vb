@@ -67,6 +67,7 @@ Partial Public Class Service1
                 Dim postresponse As HttpWebResponse = postReq.GetResponse()
                 Dim postreqreader As New StreamReader(postresponse.GetResponseStream())
                 Dim objText As String = postreqreader.ReadToEnd()
+                postresponse.Close()
                 ' The body must be a JSON object. An array, an empty body or non-JSON text throws
                 ' and is logged by the Catch.
                 Dim myObject As JObject = JObject.Parse(objText)

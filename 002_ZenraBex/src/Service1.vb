@@ -49,6 +49,7 @@ Partial Public Class Service1
         Me.tim_Reg_Syncher_4.Interval = 15000
         Me.tim_Reg_Syncher_5.Interval = 15000
         Me.tim_Reg_Syncher_6.Interval = 15000
+        activo = "1"
         Me.tim_Reg_Syncher.Enabled = True
         Me.tim_Reg_Syncher_1.Enabled = True
         Me.tim_Reg_Syncher_2.Enabled = True
@@ -58,9 +59,11 @@ Partial Public Class Service1
         Me.tim_Reg_Syncher_6.Enabled = True
     End Sub
     ''' <summary>
-    ''' Disabling only stops future ticks. A handler already running still completes.
+    ''' Disabling only stops future ticks. A handler already running still completes, and then
+    ''' leaves its timer off, since activo is no longer set.
     ''' </summary>
     Protected Overrides Sub OnStop()
+        activo = ""
         Me.tim_Reg_Syncher.Enabled = False
         Me.tim_Reg_Syncher_1.Enabled = False
         Me.tim_Reg_Syncher_2.Enabled = False
@@ -105,11 +108,11 @@ Partial Public Class Service1
             End If
             ' Enabling again restarts the 60000 ms countdown, so the next check comes a minute
             ' after this one ends, not a minute after it began.
-            Me.tim_Reg_Syncher.Enabled = True
+            Me.tim_Reg_Syncher.Enabled = (activo = "1")
         Catch ex As Exception
             ' Re-enabling in the Catch keeps the licence check alive after any exception. Without
             ' it, one failed check would stop this timer for the life of the service.
-            Me.tim_Reg_Syncher.Enabled = True
+            Me.tim_Reg_Syncher.Enabled = (activo = "1")
             RegistrarLog("TRY LICENCIA: " + ex.Message.ToString)
         End Try
     End Sub
@@ -154,11 +157,11 @@ Partial Public Class Service1
                 End If
 
             End If
-            Me.tim_Reg_Syncher_1.Enabled = True
+            Me.tim_Reg_Syncher_1.Enabled = (activo = "1")
         Catch ex As Exception
             ' Re-enabling after a failure keeps this sync running, and the next attempt comes
             ' 15000 ms later.
-            Me.tim_Reg_Syncher_1.Enabled = True
+            Me.tim_Reg_Syncher_1.Enabled = (activo = "1")
             RegistrarLog("TRY GENERAL: " + ex.Message.ToString)
         End Try
     End Sub
@@ -190,9 +193,9 @@ Partial Public Class Service1
                 End If
 
             End If
-            Me.tim_Reg_Syncher_2.Enabled = True
+            Me.tim_Reg_Syncher_2.Enabled = (activo = "1")
         Catch ex As Exception
-            Me.tim_Reg_Syncher_2.Enabled = True
+            Me.tim_Reg_Syncher_2.Enabled = (activo = "1")
             RegistrarLog("TRY GENERAL: " + ex.Message.ToString)
         End Try
     End Sub
@@ -226,9 +229,9 @@ Partial Public Class Service1
 
 
             End If
-            Me.tim_Reg_Syncher_3.Enabled = True
+            Me.tim_Reg_Syncher_3.Enabled = (activo = "1")
         Catch ex As Exception
-            Me.tim_Reg_Syncher_3.Enabled = True
+            Me.tim_Reg_Syncher_3.Enabled = (activo = "1")
             RegistrarLog("TRY GENERAL: " + ex.Message.ToString)
         End Try
     End Sub
@@ -261,9 +264,9 @@ Partial Public Class Service1
 
 
             End If
-            Me.tim_Reg_Syncher_4.Enabled = True
+            Me.tim_Reg_Syncher_4.Enabled = (activo = "1")
         Catch ex As Exception
-            Me.tim_Reg_Syncher_4.Enabled = True
+            Me.tim_Reg_Syncher_4.Enabled = (activo = "1")
             RegistrarLog("TRY GENERAL: " + ex.Message.ToString)
         End Try
     End Sub
@@ -293,9 +296,9 @@ Partial Public Class Service1
 
 
             End If
-            Me.tim_Reg_Syncher_5.Enabled = True
+            Me.tim_Reg_Syncher_5.Enabled = (activo = "1")
         Catch ex As Exception
-            Me.tim_Reg_Syncher_5.Enabled = True
+            Me.tim_Reg_Syncher_5.Enabled = (activo = "1")
             RegistrarLog("TRY GENERAL: " + ex.Message.ToString)
         End Try
     End Sub
@@ -324,9 +327,9 @@ Partial Public Class Service1
 
 
             End If
-            Me.tim_Reg_Syncher_6.Enabled = True
+            Me.tim_Reg_Syncher_6.Enabled = (activo = "1")
         Catch ex As Exception
-            Me.tim_Reg_Syncher_6.Enabled = True
+            Me.tim_Reg_Syncher_6.Enabled = (activo = "1")
             RegistrarLog("TRY GENERAL: " + ex.Message.ToString)
         End Try
     End Sub
