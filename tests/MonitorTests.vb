@@ -126,6 +126,10 @@ Public Class MonitorTests
             Assert.False(f.Visible)
             Invocar(f, "Restaurar_Click", Nothing, EventArgs.Empty)
             Assert.True(f.Visible)
+            ' Shutting Windows down or logging off is not held up.
+            cierre = New FormClosingEventArgs(CloseReason.WindowsShutDown, False)
+            Invocar(f, "frmPrincipal_FormClosing", f, cierre)
+            Assert.False(cierre.Cancel)
 
             CType(Campo(f, "_NotifyIcon1"), NotifyIcon).Visible = False
         End Using

@@ -124,6 +124,11 @@ Public Class ServicioSyncTests
         Invocar(servicio, "Upload_Saclie")
         Assert.StartsWith("TRY CATCH TABLA SACLIE - No se recibió SaclieWs", Log(cadena).Last())
         Assert.NotEmpty(IxbeLioMonitor.BaseDatos.HacerQuery("SELECT * FROM DsPedSaClie", cadena).Rows)
+        IxbeLioMonitor.BaseDatos.NonQuery("UPDATE SACONF SET Descrip = Descrip", cadena)
+        Directory.CreateDirectory(Path.Combine(carpetaWeb, "SaconfWs.json"))
+        Invocar(servicio, "Upload_Saconf")
+        Assert.StartsWith("No se recibió SaconfWs", Log(cadena).Last())
+        Assert.NotEmpty(IxbeLioMonitor.BaseDatos.HacerQuery("SELECT * FROM DsPedSaConf", cadena).Rows)
 
         IxbeLioMonitor.BaseDatos.NonQuery("UPDATE SAEXIS SET Existen = 1", cadena)
         ZenraBex.ModulePrincipal.varUrl = "http://127.0.0.1:1/"

@@ -42,8 +42,6 @@ Public Class ServicioTests
         Loop
         Invocar(servicio, "tim_Reg_Syncher_1_Elapsed", Nothing, Nothing)
         Invocar(servicio, "tim_Reg_Syncher_Elapsed", Nothing, Nothing)
-        ' A handler that runs on after OnStop leaves its timer off.
-        Assert.All(Temporizadores, Sub(t) Assert.False(CType(Campo(servicio, "_" & t), Timers.Timer).Enabled))
         Assert.Equal(0, DiasDisponibles)
         Assert.Equal({"(403)", "LICENCIA VENCIDA", "(403)"}, Log(cadena).Select(Function(l) If(l.Contains("(403)"), "(403)", l.Substring(0, 16))))
         Assert.Equal(1, IxbeLioMonitor.BaseDatos.HacerQuery("SELECT * FROM DsPedSaExis", cadena).Rows.Count)

@@ -44,7 +44,8 @@ Public Class SincronizacionTests
     Public Sub LasDiecisieteSubidasLleganAlServicioWeb()
         Dim cadena As String = NuevaBase()
         Dim carpetaWeb As String = ""
-        Using f As frmPrincipal = Preparar(cadena, NuevaWeb(carpetaWeb))
+        Dim url As String = NuevaWeb(carpetaWeb)
+        Using f As frmPrincipal = Preparar(cadena, url)
             For Each tabla As String In Subidas
                 Subir(f, tabla, cadena)
             Next
@@ -59,6 +60,7 @@ Public Class SincronizacionTests
         Assert.All(Recibido(carpetaWeb, "SsusrsWs"), Sub(u) Assert.Equal("SN-0001", CStr(u("Serial"))))
         Assert.Equal("ARROZ 1KG", CStr(Recibido(carpetaWeb, "SaprodWs")(0)("Descrip")))
         Assert.Equal("2026-11-20 11:00:00", CStr(Recibido(carpetaWeb, "SaacxcWs")(0)("FechaE")))
+        Assert.True(ConexionesLiberadas(url))
     End Sub
 
     <Fact>
@@ -66,11 +68,15 @@ Public Class SincronizacionTests
         Dim cadena As String = NuevaBase()
         Dim carpetaWeb As String = ""
         Using f As frmPrincipal = Preparar(cadena, NuevaWeb(carpetaWeb))
-            ' The web stand-in cannot keep SAEXIS rows: it answers CODE_000 with its reason.
-            Directory.CreateDirectory(Path.Combine(carpetaWeb, "SaexisWs.json"))
-            Invocar(f, "Upload_Saexis")
-            Assert.StartsWith("No se recibió SaexisWs", Log(cadena).Last())
+            ' The web stand-in cannot keep these rows: it answers CODE_000 with its reason, which is
+            ' what the log shows.
+            For Each tabla As String In {"Saexis", "Saconf", "Ssusrs", "Sadepo", "Sapart", "Saseri"}
+                Directory.CreateDirectory(Path.Combine(carpetaWeb, tabla & "Ws.json"))
+                Subir(f, tabla, cadena)
+                Assert.StartsWith("No se recibió " & tabla & "Ws", Log(cadena).Last())
+            Next
 
+            Directory.Delete(Path.Combine(carpetaWeb, "SaconfWs.json"))
             IxbeLioMonitor.BaseDatos.NonQuery("UPDATE SACONF SET NroSerialDsPed = ''", cadena)
             Invocar(f, "Upload_Saconf", cadena)
             Assert.Empty(Recibido(carpetaWeb, "SaconfWs"))

@@ -79,6 +79,7 @@ Partial Public Class frmPrincipal
                 ' Only the first line of the body is parsed, so a JSON reply spread over several
                 ' lines fails in JObject.Parse and goes to the Catch.
                 Dim responseActData As String = streamReadereActData.ReadLine()
+                actDataWs.Close()
 
                 ' Holds the top-level property values of the response in order: slot 0 is the
                 ' result code and slot 1 the message. A response with more than 111 properties
@@ -177,6 +178,7 @@ Partial Public Class frmPrincipal
                 ' Unlike Upload_Sataxsrv, the whole body is read here, so multi-line JSON is
                 ' accepted.
                 respuestaDataWs = JObject.Parse(New StreamReader(actDataWs.GetResponseStream()).ReadToEnd())
+                actDataWs.Close()
 
                 ' Any reply other than COD_000 is logged from "mensaje". If that property is
                 ' missing, ToString throws and the Catch logs that exception instead.
@@ -240,6 +242,7 @@ Partial Public Class frmPrincipal
 
                 Dim respuestaDataWs As JObject
                 respuestaDataWs = JObject.Parse(New StreamReader(actDataWs.GetResponseStream()).ReadToEnd())
+                actDataWs.Close()
 
                 If respuestaDataWs.Item("success") = "COD_000" Then
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAZONA' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)

@@ -5,9 +5,10 @@ Module ModuleInternet
 
         Try
             'Creamos una instancia de la clase WebClient
-            Dim cliente As New WebClient()
-            'Con el método DownloadFile descargamos el archivo, pasándole el Url y el destino
-            cliente.DownloadFile(Url, Path_Destino)
+            Using cliente As New WebClient()
+                'Con el método DownloadFile descargamos el archivo, pasándole el Url y el destino
+                cliente.DownloadFile(Url, Path_Destino)
+            End Using
 
             Return True
 

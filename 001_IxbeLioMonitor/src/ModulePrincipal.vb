@@ -350,6 +350,7 @@ Module ModulePrincipal
             Dim sr As New StreamReader(ReceiveStream)
 
             Dim obj = JsonConvert.DeserializeObject(Of Object)(sr.ReadLine())
+            myWebResponse.Close()
 
             Dim varVersion As String = ""
 

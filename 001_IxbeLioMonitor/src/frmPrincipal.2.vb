@@ -79,10 +79,10 @@ Partial Public Class frmPrincipal
                     ProgressBar1.Value = 90
                     ProgressBar1.Refresh()
                     Upload_Sataxprd()
-                    ProgressBar1.Value = 94
+                    ProgressBar1.Value = 91
                     ProgressBar1.Refresh()
                     Upload_Sataxsrv()
-                    ProgressBar1.Value = 90
+                    ProgressBar1.Value = 92
                     ProgressBar1.Refresh()
                     ProgressBar1.Value = 93
                     ProgressBar1.Refresh()
@@ -263,10 +263,16 @@ Partial Public Class frmPrincipal
                     ' the Catch block and in the log.
                     Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
                     Dim echo As String = New StreamReader(response.GetResponseStream()).ReadToEnd
+                    response.Close()
 
-                    ' Success is logged for any non-error HTTP reply. The body in echo is not
-                    ' inspected for this table.
-                    HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SACONF','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                    ' Success is logged when the body's "success" is COD_000; any other code logs
+                    ' the service's "mensaje".
+                    Dim respuesta As JObject = JObject.Parse(echo)
+                    If CStr(respuesta("success")) = "COD_000" Then
+                        HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SACONF','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                    Else
+                        BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(respuesta("mensaje"))), New SqlParameter("@Fecha", Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss")))
+                    End If
 
                 Catch ex As Exception
                     HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
@@ -328,6 +334,7 @@ Partial Public Class frmPrincipal
 
                 Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
                 Dim echo As String = New StreamReader(response.GetResponseStream()).ReadToEnd
+                response.Close()
 
                 success = echo
 
@@ -409,8 +416,14 @@ Partial Public Class frmPrincipal
 
                 Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
                 Dim echo As String = New StreamReader(response.GetResponseStream()).ReadToEnd
+                response.Close()
 
-                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SSUSRS','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                Dim respuesta As JObject = JObject.Parse(echo)
+                If CStr(respuesta("success")) = "COD_000" Then
+                    HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SSUSRS','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                Else
+                    BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(respuesta("mensaje"))), New SqlParameter("@Fecha", Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss")))
+                End If
 
             Catch ex As Exception
                 HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)

@@ -96,6 +96,7 @@ Partial Public Class frmPrincipal
                 ' ReadLine takes only the first line of the body, so the reply JSON must sit on
                 ' one line or the parse fails and the error is logged through the Catch.
                 Dim Json = New StreamReader(response.GetResponseStream()).ReadLine()
+                response.Close()
                 Dim MyCampos(110) As Object
 
                 ' Properties are read by position, not name: the first must hold the status code
@@ -169,6 +170,7 @@ Partial Public Class frmPrincipal
                 reqst.Close()
                 Dim response As System.Net.HttpWebResponse = CType(request.GetResponse(), System.Net.HttpWebResponse)
                 Dim Json = New StreamReader(response.GetResponseStream()).ReadLine()
+                response.Close()
                 Dim MyCampos(110) As Object
 
                 Dim properties = JObject.Parse(Json).Children().ToList()
@@ -248,6 +250,7 @@ Partial Public Class frmPrincipal
                 ' ReadToEnd reads the whole body, so a reply spread over several lines still
                 ' parses here.
                 Dim Json = New StreamReader(response.GetResponseStream()).ReadToEnd
+                response.Close()
                 Dim sJSON As Newtonsoft.Json.Linq.JObject
                 sJSON = Newtonsoft.Json.Linq.JObject.Parse(Json)
                 ' This reply is read by property name, so order does not matter here. A missing
@@ -270,7 +273,7 @@ Partial Public Class frmPrincipal
         dataRefresh()
     End Sub
     ''' <summary>
-    ''' Sends every SADEPO row in one POST and logs success once any response comes back.
+    ''' Sends every SADEPO row in one POST and logs the outcome the service answers.
     ''' </summary>
     Private Sub Upload_Sadepo()
         Dim dtSadepo As New DataTable
@@ -307,12 +310,17 @@ Partial Public Class frmPrincipal
                 reqst.Write(data, 0, data.Length)
                 reqst.Close()
                 Dim response As System.Net.HttpWebResponse
-                ' GetResponse throws a WebException on an HTTP error status, so reaching the next
-                ' line means a success status. The body itself is read but never checked before
-                ' logging the upload.
+                ' GetResponse throws a WebException on an HTTP error status. A success status
+                ' still carries the service's own code in the body, checked as for SASERV.
                 response = request.GetResponse()
                 Dim Json = New StreamReader(response.GetResponseStream()).ReadToEnd
-                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SADEPO','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                response.Close()
+                Dim sJSON As JObject = JObject.Parse(Json)
+                If CStr(sJSON("success")) = "COD_000" Then
+                    HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SADEPO','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                Else
+                    BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(sJSON("mensaje"))), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+                End If
 
             Catch ex As Exception
                 HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)

@@ -75,6 +75,7 @@ Partial Public Class frmPrincipal
                 ' the whole JSON object on one line. A line break inside the object makes
                 ' JObject.Parse fail, and the exception message is what gets logged.
                 Dim reader = New StreamReader(Response.GetResponseStream()).ReadLine()
+                Response.Close()
 
                 Dim mensaje() As Object = New Object(110) {}
                 Dim children = JObject.Parse(reader).Children.ToList
@@ -165,6 +166,7 @@ Partial Public Class frmPrincipal
 
                 Dim Response As HttpWebResponse = CType(requestWebSaclie.GetResponse(), HttpWebResponse)
                 Dim reader = New StreamReader(Response.GetResponseStream()).ReadLine()
+                Response.Close()
 
                 Dim mensaje() As Object = New Object(110) {}
                 Dim children = JObject.Parse(reader).Children.ToList
@@ -230,6 +232,7 @@ Partial Public Class frmPrincipal
 
                 Dim Response As HttpWebResponse = CType(requestWebSaclie10.GetResponse(), HttpWebResponse)
                 Dim reader = New StreamReader(Response.GetResponseStream()).ReadLine()
+                Response.Close()
 
                 Dim mensaje() As Object = New Object(110) {}
                 Dim children = JObject.Parse(reader).Children.ToList
@@ -297,6 +300,7 @@ Partial Public Class frmPrincipal
 
                 Dim Response As HttpWebResponse = CType(requestWebSavend.GetResponse(), HttpWebResponse)
                 Dim reader = JObject.Parse(New StreamReader(Response.GetResponseStream()).ReadToEnd)
+                Response.Close()
 
                 ' Unlike the other uploads, this one reads the whole body and looks up "success"
                 ' and "mensaje" by name, so property order and line breaks do not matter here.
@@ -357,6 +361,7 @@ Partial Public Class frmPrincipal
 
                 Dim Response As HttpWebResponse = CType(requestWebSataxprd.GetResponse(), HttpWebResponse)
                 Dim reader = New StreamReader(Response.GetResponseStream()).ReadLine()
+                Response.Close()
 
                 Dim mensaje() As Object = New Object(110) {}
                 Dim children = JObject.Parse(reader).Children.ToList

@@ -320,12 +320,18 @@ Partial Public Class frmPrincipal
                 ' HttpWebRequest throws WebException for error status codes, so a rejected upload
                 ' goes to Catch and logs the message, not the success text.
                 Dim response = TryCast(request.GetResponse(), HttpWebResponse)
-                ' The body is read to finish the exchange, but its content is not checked.
-                ' Reaching the next line means any successful status.
+                ' The body carries the service's own code: COD_000 logs the upload, any other
+                ' code the service's "mensaje".
                 Dim Resp = New StreamReader(response.GetResponseStream()).ReadToEnd()
-                ' Success is logged only after the response has been read. The date is written as
-                ' text in dd/MM/yyyy with a 24-hour clock.
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAPART','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                response.Close()
+                Dim Respuesta As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.Linq.JObject.Parse(Resp)
+                If CStr(Respuesta("success")) = "COD_000" Then
+                    ' Success is logged only after the response has been read. The date is written
+                    ' as text in dd/MM/yyyy with a 24-hour clock.
+                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAPART','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                Else
+                    BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(Respuesta("mensaje"))), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+                End If
             Catch ex As Exception
                 ' Doubling single quotes lets the exception text sit inside the SQL string
                 ' literal. The log then holds the bare message, without the table name.
@@ -368,7 +374,13 @@ Partial Public Class frmPrincipal
                 st.Close()
                 Dim response = TryCast(request.GetResponse(), HttpWebResponse)
                 Dim Resp = New StreamReader(response.GetResponseStream()).ReadToEnd()
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SACODBAR','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                response.Close()
+                Dim Respuesta As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.Linq.JObject.Parse(Resp)
+                If CStr(Respuesta("success")) = "COD_000" Then
+                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SACODBAR','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                Else
+                    BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(Respuesta("mensaje"))), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+                End If
             Catch ex As Exception
                 BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
@@ -410,7 +422,13 @@ Partial Public Class frmPrincipal
                 st.Close()
                 Dim response = TryCast(request.GetResponse(), HttpWebResponse)
                 Dim Resp = New StreamReader(response.GetResponseStream()).ReadToEnd()
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SASERI','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                response.Close()
+                Dim Respuesta As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.Linq.JObject.Parse(Resp)
+                If CStr(Respuesta("success")) = "COD_000" Then
+                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SASERI','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                Else
+                    BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(Respuesta("mensaje"))), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+                End If
             Catch ex As Exception
                 BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try

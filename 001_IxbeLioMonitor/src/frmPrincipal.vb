@@ -50,10 +50,11 @@ Partial Public Class frmPrincipal
     End Sub
 
     ''' <summary>
-    ''' The close button only hides the form. The process ends only through the End statements, such
-    ''' as the one in Salir_Click.
+    ''' The close button only hides the form. The process ends through the End statements, such as
+    ''' the one in Salir_Click, or when Windows shuts down or the user logs off.
     ''' </summary>
     Private Sub frmPrincipal_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If e.CloseReason = CloseReason.WindowsShutDown Then Exit Sub
         ' Cancelar el cierre del formulario al presionar el botón X y ocultar la aplicación.
         e.Cancel = True
         Me.Visible = False ' Ocultar
@@ -328,9 +329,10 @@ Partial Public Class frmPrincipal
                 theController.Start()
             End If
 
-            ' With no timeout, this blocks the UI until the service reports Running. A failed
-            ' start ends in the catch, which shows the stopped state.
-            theController.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running)
+            ' This blocks the UI until the service reports Running, for at most the 30 seconds
+            ' the service manager gives a start. A failed start ends in the catch, which shows the
+            ' stopped state.
+            theController.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running, TimeSpan.FromSeconds(30))
             theController.Close()
 
             lblEstado.Text = "CONECTADO"

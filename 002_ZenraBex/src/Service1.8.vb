@@ -160,11 +160,17 @@ Partial Public Class Service1
                     Dim myResult As String = lector.ReadToEnd()
                     httpResponse.Close()
 
-                    ' The rows leave the queue once the POST has been answered.
-                    For i As Integer = 0 To dtsaconf.Rows.Count - 1
-                        NonQuery("DELETE DsPedSaConf WHERE Id='" & dtsaconf.Rows(i)("Id").ToString().Replace("'", "''") & "' ", CadenaConex)
-                    Next
-                    HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "UPLOAD TABLA SACONF" & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                    ' The rows leave the queue once the service answers COD_000; any other code logs
+                    ' the service's "mensaje" and keeps them.
+                    Dim respuesta As JObject = JObject.Parse(myResult)
+                    If CStr(respuesta("success")) = "COD_000" Then
+                        For i As Integer = 0 To dtsaconf.Rows.Count - 1
+                            NonQuery("DELETE DsPedSaConf WHERE Id='" & dtsaconf.Rows(i)("Id").ToString().Replace("'", "''") & "' ", CadenaConex)
+                        Next
+                        HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "UPLOAD TABLA SACONF" & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                    Else
+                        NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(respuesta("mensaje"))), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+                    End If
 
                 Catch ex As Exception
 
