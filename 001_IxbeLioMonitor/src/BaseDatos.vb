@@ -44,6 +44,13 @@ Module BaseDatos
         End Try
     End Function
 
+    ''' <summary>
+    ''' Deja en IxbeLio_Log una fila con la descripción y la fecha de ahora.
+    ''' </summary>
+    Public Sub InsertarLog(ByVal Descripcion As String, ByVal Cadena As String)
+        NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", Cadena, New SqlParameter("@Descripcion", Descripcion), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+    End Sub
+
     Public Function ProbarConexion(ByVal Cadena As String) As Boolean
         Try
             Using cn As New SqlConnection(Cadena)

@@ -271,7 +271,7 @@ Partial Public Class frmPrincipal
                     If CStr(respuesta("success")) = "COD_000" Then
                         HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SACONF','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                     Else
-                        BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(respuesta("mensaje"))), New SqlParameter("@Fecha", Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss")))
+                        BaseDatos.InsertarLog(CStr(respuesta("mensaje")), CadenaConex)
                     End If
 
                 Catch ex As Exception
@@ -422,7 +422,7 @@ Partial Public Class frmPrincipal
                 If CStr(respuesta("success")) = "COD_000" Then
                     HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SSUSRS','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
-                    BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(respuesta("mensaje"))), New SqlParameter("@Fecha", Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss")))
+                    BaseDatos.InsertarLog(CStr(respuesta("mensaje")), CadenaConex)
                 End If
 
             Catch ex As Exception

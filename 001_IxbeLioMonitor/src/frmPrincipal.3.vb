@@ -319,7 +319,7 @@ Partial Public Class frmPrincipal
                 If CStr(sJSON("success")) = "COD_000" Then
                     HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SADEPO','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
-                    BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(sJSON("mensaje"))), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+                    BaseDatos.InsertarLog(CStr(sJSON("mensaje")), CadenaConex)
                 End If
 
             Catch ex As Exception

@@ -330,7 +330,7 @@ Partial Public Class frmPrincipal
                     ' as text in dd/MM/yyyy with a 24-hour clock.
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAPART','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
-                    BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(Respuesta("mensaje"))), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+                    BaseDatos.InsertarLog(CStr(Respuesta("mensaje")), CadenaConex)
                 End If
             Catch ex As Exception
                 ' Doubling single quotes lets the exception text sit inside the SQL string
@@ -379,7 +379,7 @@ Partial Public Class frmPrincipal
                 If CStr(Respuesta("success")) = "COD_000" Then
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SACODBAR','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
-                    BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(Respuesta("mensaje"))), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+                    BaseDatos.InsertarLog(CStr(Respuesta("mensaje")), CadenaConex)
                 End If
             Catch ex As Exception
                 BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
@@ -427,7 +427,7 @@ Partial Public Class frmPrincipal
                 If CStr(Respuesta("success")) = "COD_000" Then
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SASERI','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
-                    BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(Respuesta("mensaje"))), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+                    BaseDatos.InsertarLog(CStr(Respuesta("mensaje")), CadenaConex)
                 End If
             Catch ex As Exception
                 BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)

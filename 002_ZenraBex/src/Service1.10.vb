@@ -20,11 +20,7 @@ Partial Public Class Service1
                           .SData1 = dt.Rows(i)("SData1"), .SData2 = dt.Rows(i)("SData2"), .SData3 = dt.Rows(i)("SData3"),
                           .CodVend = IIf(IsDBNull(dt.Rows(i)("CodVend")), "", dt.Rows(i)("CodVend")), .Evento = dt.Rows(i)("Evento")})
             Next
-            If EnviarCola("SsusrsWs", "SSUSRS", JsonConvert.SerializeObject(lista)) Then
-                For Each fila As DataRow In dt.Rows
-                    BaseDatos.NonQuery("DELETE DsPedSsUsrs WHERE Id=@Id", CadenaConex, New SqlParameter("@Id", fila("Id")))
-                Next
-            End If
+            EnviarCola("SsusrsWs", "SSUSRS", JsonConvert.SerializeObject(lista), "DsPedSsUsrs", dt)
         End If
     End Sub 'TABLA SSUSRS
 
@@ -39,21 +35,17 @@ Partial Public Class Service1
                 lista.Add(New SadepoDetails With {.CodUbic = dt.Rows(i)("CodUbic"), .Descrip = dt.Rows(i)("Descrip"),
                           .Activo = dt.Rows(i)("Activo"), .Evento = dt.Rows(i)("Evento")})
             Next
-            If EnviarCola("SadepoWs", "SADEPO", JsonConvert.SerializeObject(lista)) Then
-                For Each fila As DataRow In dt.Rows
-                    BaseDatos.NonQuery("DELETE DsPedSaDepo WHERE Id=@Id", CadenaConex, New SqlParameter("@Id", fila("Id")))
-                Next
-            End If
+            EnviarCola("SadepoWs", "SADEPO", JsonConvert.SerializeObject(lista), "DsPedSaDepo", dt)
         End If
     End Sub 'TABLA SADEPO
 
     ''' <summary>
     ''' Envía el JSON al servicio web y deja en IxbeLio_Log la respuesta: la subida aceptada, el
-    ''' mensaje del servicio o el texto de la excepción. True si el servicio aceptó las filas.
+    ''' mensaje del servicio o el texto de la excepción. Solo si el servicio aceptó las filas salen
+    ''' de la cola.
     ''' </summary>
-    Private Function EnviarCola(ByVal servicio As String, ByVal tabla As String, ByVal json As String) As Boolean
+    Private Sub EnviarCola(ByVal servicio As String, ByVal tabla As String, ByVal json As String, ByVal cola As String, ByVal filas As DataTable)
         Dim texto As String
-        Dim aceptado As Boolean = False
         Try
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
             Dim datos As Byte() = New Text.UTF8Encoding().GetBytes(json)
@@ -70,13 +62,18 @@ Partial Public Class Service1
             Using r As WebResponse = request.GetResponse()
                 respuesta = JObject.Parse(New StreamReader(r.GetResponseStream()).ReadToEnd())
             End Using
-            aceptado = CStr(respuesta("success")) = "COD_000"
-            texto = If(aceptado, "UPLOAD TABLA " & tabla, respuesta("mensaje").ToString())
+            If CStr(respuesta("success")) = "COD_000" Then
+                For Each fila As DataRow In filas.Rows
+                    BaseDatos.NonQuery("DELETE " & cola & " WHERE Id=@Id", CadenaConex, New SqlParameter("@Id", fila("Id")))
+                Next
+                texto = "UPLOAD TABLA " & tabla
+            Else
+                texto = respuesta("mensaje").ToString()
+            End If
         Catch ex As Exception
             texto = ex.Message
         End Try
-        BaseDatos.NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", texto), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
-        Return aceptado
-    End Function
+        BaseDatos.InsertarLog(texto, CadenaConex)
+    End Sub
 
 End Class

@@ -169,7 +169,7 @@ Partial Public Class Service1
                         Next
                         HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "UPLOAD TABLA SACONF" & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                     Else
-                        NonQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES (@Descripcion,@Fecha)", CadenaConex, New SqlParameter("@Descripcion", CStr(respuesta("mensaje"))), New SqlParameter("@Fecha", Format(Date.Now, "dd/MM/yyyy HH:mm:ss")))
+                        BaseDatos.InsertarLog(CStr(respuesta("mensaje")), CadenaConex)
                     End If
 
                 Catch ex As Exception
