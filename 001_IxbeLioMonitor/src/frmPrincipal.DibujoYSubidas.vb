@@ -280,22 +280,22 @@ Partial Public Class frmPrincipal
     Private Sub Upload_Sapart()
         ' Preparar envio masivo Sapart 17/12/2022
 
-        Dim codigoBarras As DataTable
-        codigoBarras = New DataTable
-        codigoBarras = BaseDatos.HacerQuery("SELECT CodProd,NroUnico,IsNull(CodAlte,'') As CodAlte,Cantidad,EsUnid,EsServ,EsFijo,'I' As Evento FROM SAPART ", CadenaConex)
-        If codigoBarras.Rows.Count > 0 Then
+        Dim dtSapart As DataTable
+        dtSapart = New DataTable
+        dtSapart = BaseDatos.HacerQuery("SELECT CodProd,NroUnico,IsNull(CodAlte,'') As CodAlte,Cantidad,EsUnid,EsServ,EsFijo,'I' As Evento FROM SAPART ", CadenaConex)
+        If dtSapart.Rows.Count > 0 Then
             Dim Lista_Sapart As List(Of SapartDetails) = New List(Of SapartDetails)()
-            For i = 0 To codigoBarras.Rows.Count - 1
+            For i = 0 To dtSapart.Rows.Count - 1
                 Lista_Sapart.Add(New SapartDetails With
                             {.Serial = LicSucursal,
-                            .CodProd = codigoBarras.Rows(i)("CodProd"),
-                            .NroUnico = codigoBarras.Rows(i)("NroUnico"),
-                            .CodAlte = codigoBarras.Rows(i)("CodAlte"),
-                            .Cantidad = codigoBarras.Rows(i)("Cantidad"),
-                            .EsUnid = codigoBarras.Rows(i)("EsUnid"),
-                            .EsServ = codigoBarras.Rows(i)("EsServ"),
-                            .EsFijo = codigoBarras.Rows(i)("EsFijo"),
-                            .Evento = codigoBarras.Rows(i)("Evento")
+                            .CodProd = dtSapart.Rows(i)("CodProd"),
+                            .NroUnico = dtSapart.Rows(i)("NroUnico"),
+                            .CodAlte = dtSapart.Rows(i)("CodAlte"),
+                            .Cantidad = dtSapart.Rows(i)("Cantidad"),
+                            .EsUnid = dtSapart.Rows(i)("EsUnid"),
+                            .EsServ = dtSapart.Rows(i)("EsServ"),
+                            .EsFijo = dtSapart.Rows(i)("EsFijo"),
+                            .Evento = dtSapart.Rows(i)("Evento")
                         })
             Next
             Dim json As String = JsonConvert.SerializeObject(Lista_Sapart)

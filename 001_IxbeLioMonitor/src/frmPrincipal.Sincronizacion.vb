@@ -200,50 +200,50 @@ Partial Public Class frmPrincipal
 
     Private Sub Upload_Saconf(ByVal CadenaConexSuc As String)
 
-        Dim dCustomers As New DataTable
+        Dim dtSaconf As New DataTable
         ' The IsNull wrappers turn NULL columns into '' or 0, so the row values below are never
         ' DBNull for these columns. Evento is the constant 'I' on every row.
-        dCustomers = HacerQuery("SELECT IsNull(NroSerialDsPed,'') As NroSerial,IsNull(Descrip,'') As Descrip,IsNull(Direc1,'') As Direc1,IsNull(Direc2,'') As Direc2,IsNull(Email,'') As Email,IsNull(Telef,'') As Telef,IsNull(RIF,'') As RIF,IsNull(Factor,0) As Factor,IsNull(IdVersion,0) As IdVersion,IsNull(KeySerial,'') As KeySerial,IsNull(MesCurso,'') As MesCurso,'I' As Evento FROM SACONF ", CadenaConexSuc)
+        dtSaconf = HacerQuery("SELECT IsNull(NroSerialDsPed,'') As NroSerial,IsNull(Descrip,'') As Descrip,IsNull(Direc1,'') As Direc1,IsNull(Direc2,'') As Direc2,IsNull(Email,'') As Email,IsNull(Telef,'') As Telef,IsNull(RIF,'') As RIF,IsNull(Factor,0) As Factor,IsNull(IdVersion,0) As IdVersion,IsNull(KeySerial,'') As KeySerial,IsNull(MesCurso,'') As MesCurso,'I' As Evento FROM SACONF ", CadenaConexSuc)
 
-        If dCustomers.Rows.Count > 0 Then
+        If dtSaconf.Rows.Count > 0 Then
 
-            Dim lstCustomers As New List(Of SaconfDetails)
+            Dim lstSaconf As New List(Of SaconfDetails)
 
-            For I = 0 To dCustomers.Rows.Count - 1
+            For I = 0 To dtSaconf.Rows.Count - 1
 
                 ' This is overwritten on every row, so with several SACONF rows the last serial
                 ' stays in LicSucursal for the rest of this branch.
-                LicSucursal = dCustomers.Rows(I)("NroSerial")
+                LicSucursal = dtSaconf.Rows(I)("NroSerial")
 
-                lstCustomers.Add(New SaconfDetails With {.Serial = LicSucursal,
-                                                         .Descrip = dCustomers.Rows(I)("Descrip"),
-                                                         .Direc1 = IIf(IsDBNull(dCustomers.Rows(I)("Direc1")), "", dCustomers.Rows(I)("Direc1")),
-                                                         .Direc2 = IIf(IsDBNull(dCustomers.Rows(I)("Direc2")), "", dCustomers.Rows(I)("Direc2")),
-                                                         .Email = IIf(IsDBNull(dCustomers.Rows(I)("Email")), "", dCustomers.Rows(I)("Email")),
-                                                         .Telef = IIf(IsDBNull(dCustomers.Rows(I)("Telef")), "", dCustomers.Rows(I)("Telef")),
-                                                         .RIF = IIf(IsDBNull(dCustomers.Rows(I)("RIF")), "", dCustomers.Rows(I)("RIF")),
-                                                         .Factor = dCustomers.Rows(I)("Factor"),
-                                                         .IdVersion = dCustomers.Rows(I)("IdVersion"),
-                                                         .KeySerial = dCustomers.Rows(I)("KeySerial"),
-                                                         .MesCurso = dCustomers.Rows(I)("MesCurso"),
-                                                         .Evento = dCustomers.Rows(I)("Evento")})
+                lstSaconf.Add(New SaconfDetails With {.Serial = LicSucursal,
+                                                         .Descrip = dtSaconf.Rows(I)("Descrip"),
+                                                         .Direc1 = IIf(IsDBNull(dtSaconf.Rows(I)("Direc1")), "", dtSaconf.Rows(I)("Direc1")),
+                                                         .Direc2 = IIf(IsDBNull(dtSaconf.Rows(I)("Direc2")), "", dtSaconf.Rows(I)("Direc2")),
+                                                         .Email = IIf(IsDBNull(dtSaconf.Rows(I)("Email")), "", dtSaconf.Rows(I)("Email")),
+                                                         .Telef = IIf(IsDBNull(dtSaconf.Rows(I)("Telef")), "", dtSaconf.Rows(I)("Telef")),
+                                                         .RIF = IIf(IsDBNull(dtSaconf.Rows(I)("RIF")), "", dtSaconf.Rows(I)("RIF")),
+                                                         .Factor = dtSaconf.Rows(I)("Factor"),
+                                                         .IdVersion = dtSaconf.Rows(I)("IdVersion"),
+                                                         .KeySerial = dtSaconf.Rows(I)("KeySerial"),
+                                                         .MesCurso = dtSaconf.Rows(I)("MesCurso"),
+                                                         .Evento = dtSaconf.Rows(I)("Evento")})
             Next
             ' The upload is skipped when the first row's serial is empty. Because of the IsNull in
             ' the query, a NULL serial arrives here as ''.
-            If (Not IsNothing(dCustomers.Rows(0)("NroSerial")) And Not IsDBNull(dCustomers.Rows(0)("NroSerial")) And dCustomers.Rows(0)("NroSerial") <> "") Then
-                Dim JSONstr As String = JsonConvert.SerializeObject(lstCustomers)
+            If (Not IsNothing(dtSaconf.Rows(0)("NroSerial")) And Not IsDBNull(dtSaconf.Rows(0)("NroSerial")) And dtSaconf.Rows(0)("NroSerial") <> "") Then
+                Dim JSONstr As String = JsonConvert.SerializeObject(lstSaconf)
 
                 Try
 
                     ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
-                    Dim loginURL As String = varUrl & "SaconfWs"
+                    Dim endPoint As String = varUrl & "SaconfWs"
                     Dim encoding As New UTF8Encoding()
                     ' The body is encoded as UTF-8 bytes so that ContentLength matches the bytes
                     ' sent. For example, "ñ" counts as 1 character but 2 bytes.
                     Dim postData As Byte() = encoding.GetBytes(JSONstr)
 
-                    Dim request As HttpWebRequest = DirectCast(WebRequest.Create(loginURL), HttpWebRequest)
+                    Dim request As HttpWebRequest = DirectCast(WebRequest.Create(endPoint), HttpWebRequest)
                     request.Method = "POST"
                     request.KeepAlive = True
                     ' The timeout is in milliseconds: 1,000,000 ms is about 16.7 minutes, which
@@ -288,39 +288,39 @@ Partial Public Class frmPrincipal
 
     Private Sub Upload_Saexis()
 
-        Dim dCustomers As New DataTable
-        dCustomers = HacerQuery("SELECT CodProd,CodUbic,Existen,ExUnidad,CantPed,UnidPed,CantCom,UnidCom,'I' As Evento FROM SAEXIS ", CadenaConex)
+        Dim dtSaexis As New DataTable
+        dtSaexis = HacerQuery("SELECT CodProd,CodUbic,Existen,ExUnidad,CantPed,UnidPed,CantCom,UnidCom,'I' As Evento FROM SAEXIS ", CadenaConex)
 
-        If dCustomers.Rows.Count > 0 Then
+        If dtSaexis.Rows.Count > 0 Then
 
-            Dim lstCustomers As New List(Of SaexisDetails)
+            Dim lstSaexis As New List(Of SaexisDetails)
 
-            For I = 0 To dCustomers.Rows.Count - 1
+            For I = 0 To dtSaexis.Rows.Count - 1
 
-                lstCustomers.Add(New SaexisDetails With {.CodProd = dCustomers.Rows(I)("CodProd"),
-                                                         .CodUbic = dCustomers.Rows(I)("CodUbic"),
-                                                         .Existen = dCustomers.Rows(I)("Existen"),
-                                                         .ExUnidad = dCustomers.Rows(I)("ExUnidad"),
-                                                         .CantPed = dCustomers.Rows(I)("CantPed"),
-                                                         .UnidPed = dCustomers.Rows(I)("UnidPed"),
-                                                         .CantCom = dCustomers.Rows(I)("CantCom"),
-                                                         .UnidCom = dCustomers.Rows(I)("UnidCom"),
-                                                         .Evento = dCustomers.Rows(I)("Evento")})
+                lstSaexis.Add(New SaexisDetails With {.CodProd = dtSaexis.Rows(I)("CodProd"),
+                                                         .CodUbic = dtSaexis.Rows(I)("CodUbic"),
+                                                         .Existen = dtSaexis.Rows(I)("Existen"),
+                                                         .ExUnidad = dtSaexis.Rows(I)("ExUnidad"),
+                                                         .CantPed = dtSaexis.Rows(I)("CantPed"),
+                                                         .UnidPed = dtSaexis.Rows(I)("UnidPed"),
+                                                         .CantCom = dtSaexis.Rows(I)("CantCom"),
+                                                         .UnidCom = dtSaexis.Rows(I)("UnidCom"),
+                                                         .Evento = dtSaexis.Rows(I)("Evento")})
 
             Next
 
             Dim success As String = ""
-            Dim JSONstr As String = JsonConvert.SerializeObject(lstCustomers)
+            Dim JSONstr As String = JsonConvert.SerializeObject(lstSaexis)
 
             Try
 
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
-                Dim loginURL As String = varUrl & "SaexisWs"
+                Dim endPoint As String = varUrl & "SaexisWs"
                 Dim encoding As New UTF8Encoding()
                 Dim postData As Byte() = encoding.GetBytes(JSONstr)
 
-                Dim request As HttpWebRequest = DirectCast(WebRequest.Create(loginURL), HttpWebRequest)
+                Dim request As HttpWebRequest = DirectCast(WebRequest.Create(endPoint), HttpWebRequest)
                 request.Method = "POST"
                 request.KeepAlive = True
                 request.Timeout = 1000000
@@ -370,39 +370,39 @@ Partial Public Class frmPrincipal
 
     Private Sub Upload_Ssusrs(ByVal CadenaConexSuc As String)
 
-        Dim dCustomers As New DataTable
+        Dim dtSsusrs As New DataTable
         ' Only CodVend is wrapped in ISNULL, so it reaches the service as '' rather than null.
-        dCustomers = HacerQuery("SELECT CodUsua,Descrip,SData1,SData2,SData3,ISNULL(CodVend,'') as CodVend,'I' As Evento FROM SSUSRS", CadenaConexSuc)
+        dtSsusrs = HacerQuery("SELECT CodUsua,Descrip,SData1,SData2,SData3,ISNULL(CodVend,'') as CodVend,'I' As Evento FROM SSUSRS", CadenaConexSuc)
 
-        If dCustomers.Rows.Count > 0 Then
+        If dtSsusrs.Rows.Count > 0 Then
 
-            Dim lstCustomers As New List(Of SsusrsDetails)
+            Dim lstSsusrs As New List(Of SsusrsDetails)
 
-            For I = 0 To dCustomers.Rows.Count - 1
+            For I = 0 To dtSsusrs.Rows.Count - 1
 
                 ' Every user row carries the branch serial that Upload_Saconf set just before this
                 ' call.
-                lstCustomers.Add(New SsusrsDetails With {.Serial = LicSucursal,
-                                                         .CodUsua = dCustomers.Rows(I)("CodUsua"),
-                                                         .Descrip = dCustomers.Rows(I)("Descrip"),
-                                                         .SData1 = dCustomers.Rows(I)("SData1"),
-                                                         .SData2 = dCustomers.Rows(I)("SData2"),
-                                                         .SData3 = dCustomers.Rows(I)("SData3"),
-                                                         .CodVend = dCustomers.Rows(I)("CodVend"),
-                                                         .Evento = dCustomers.Rows(I)("Evento")})
+                lstSsusrs.Add(New SsusrsDetails With {.Serial = LicSucursal,
+                                                         .CodUsua = dtSsusrs.Rows(I)("CodUsua"),
+                                                         .Descrip = dtSsusrs.Rows(I)("Descrip"),
+                                                         .SData1 = dtSsusrs.Rows(I)("SData1"),
+                                                         .SData2 = dtSsusrs.Rows(I)("SData2"),
+                                                         .SData3 = dtSsusrs.Rows(I)("SData3"),
+                                                         .CodVend = dtSsusrs.Rows(I)("CodVend"),
+                                                         .Evento = dtSsusrs.Rows(I)("Evento")})
             Next
 
-            Dim JSONstr As String = JsonConvert.SerializeObject(lstCustomers)
+            Dim JSONstr As String = JsonConvert.SerializeObject(lstSsusrs)
 
             Try
 
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
-                Dim loginURL As String = varUrl & "SsusrsWs"
+                Dim endPoint As String = varUrl & "SsusrsWs"
                 Dim encoding As New UTF8Encoding()
                 Dim postData As Byte() = encoding.GetBytes(JSONstr)
 
-                Dim request As HttpWebRequest = DirectCast(WebRequest.Create(loginURL), HttpWebRequest)
+                Dim request As HttpWebRequest = DirectCast(WebRequest.Create(endPoint), HttpWebRequest)
                 request.Method = "POST"
                 request.KeepAlive = True
                 request.Timeout = 1000000

@@ -74,11 +74,11 @@ Partial Public Class frmPrincipal
                 ' ReadLine takes only the first line of the body, so the service must answer with
                 ' the whole JSON object on one line. A line break inside the object makes
                 ' JObject.Parse fail, and the exception message is what gets logged.
-                Dim reader = New StreamReader(Response.GetResponseStream()).ReadLine()
+                Dim respuestaTexto = New StreamReader(Response.GetResponseStream()).ReadLine()
                 Response.Close()
 
                 Dim mensaje() As Object = New Object(110) {}
-                Dim children = JObject.Parse(reader).Children.ToList
+                Dim children = JObject.Parse(respuestaTexto).Children.ToList
                 ' Nothing for an Integer is 0, so filling starts at mensaje(0).
                 Dim i As Integer = Nothing
                 ' Properties are read by position, not by name. The first value must be the status
@@ -165,11 +165,11 @@ Partial Public Class frmPrincipal
                 postStream.Close()
 
                 Dim Response As HttpWebResponse = CType(requestWebSaclie.GetResponse(), HttpWebResponse)
-                Dim reader = New StreamReader(Response.GetResponseStream()).ReadLine()
+                Dim respuestaTexto = New StreamReader(Response.GetResponseStream()).ReadLine()
                 Response.Close()
 
                 Dim mensaje() As Object = New Object(110) {}
-                Dim children = JObject.Parse(reader).Children.ToList
+                Dim children = JObject.Parse(respuestaTexto).Children.ToList
                 Dim i As Integer = Nothing
                 For Each x As JProperty In children
                     mensaje(i) = x.Value
@@ -231,11 +231,11 @@ Partial Public Class frmPrincipal
                 postStream.Close()
 
                 Dim Response As HttpWebResponse = CType(requestWebSaclie10.GetResponse(), HttpWebResponse)
-                Dim reader = New StreamReader(Response.GetResponseStream()).ReadLine()
+                Dim respuestaTexto = New StreamReader(Response.GetResponseStream()).ReadLine()
                 Response.Close()
 
                 Dim mensaje() As Object = New Object(110) {}
-                Dim children = JObject.Parse(reader).Children.ToList
+                Dim children = JObject.Parse(respuestaTexto).Children.ToList
                 Dim i As Integer = Nothing
                 For Each x As JProperty In children
                     mensaje(i) = x.Value
@@ -299,18 +299,18 @@ Partial Public Class frmPrincipal
                 postStream.Close()
 
                 Dim Response As HttpWebResponse = CType(requestWebSavend.GetResponse(), HttpWebResponse)
-                Dim reader = JObject.Parse(New StreamReader(Response.GetResponseStream()).ReadToEnd)
+                Dim respuesta = JObject.Parse(New StreamReader(Response.GetResponseStream()).ReadToEnd)
                 Response.Close()
 
                 ' Unlike the other uploads, this one reads the whole body and looks up "success"
                 ' and "mensaje" by name, so property order and line breaks do not matter here.
-                If reader("success") = "COD_000" Then
+                If respuesta("success") = "COD_000" Then
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAVEND' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
                     ' Any status other than COD_000 logs the server text with no table prefix. If
                     ' "mensaje" is absent, ToString throws and the Catch logs that exception
                     ' instead.
-                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(reader("mensaje").ToString(), "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(respuesta("mensaje").ToString(), "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 End If
 
             Catch ex As Exception
@@ -360,11 +360,11 @@ Partial Public Class frmPrincipal
                 postStream.Close()
 
                 Dim Response As HttpWebResponse = CType(requestWebSataxprd.GetResponse(), HttpWebResponse)
-                Dim reader = New StreamReader(Response.GetResponseStream()).ReadLine()
+                Dim respuestaTexto = New StreamReader(Response.GetResponseStream()).ReadLine()
                 Response.Close()
 
                 Dim mensaje() As Object = New Object(110) {}
-                Dim children = JObject.Parse(reader).Children.ToList
+                Dim children = JObject.Parse(respuestaTexto).Children.ToList
                 Dim i As Integer = Nothing
                 For Each x As JProperty In children
                     mensaje(i) = x.Value

@@ -75,10 +75,10 @@ Partial Public Class frmPrincipal
                 ' The flags are ORed, so every listed protocol stays enabled. This sets a
                 ' process-wide value that every later request in the application also uses.
                 ServicePointManager.SecurityProtocol = DirectCast(3072, SecurityProtocolType) Or DirectCast(768, SecurityProtocolType) Or SecurityProtocolType.Tls
-                Dim _EndPoind As String = varUrl & "SaprodWs"
+                Dim endPoint As String = varUrl & "SaprodWs"
                 Dim encoding As New System.Text.UTF8Encoding
                 Dim data As Byte() = encoding.GetBytes(_Resultado)
-                Dim request As System.Net.HttpWebRequest = CType(System.Net.WebRequest.Create(_EndPoind), System.Net.HttpWebRequest)
+                Dim request As System.Net.HttpWebRequest = CType(System.Net.WebRequest.Create(endPoint), System.Net.HttpWebRequest)
                 request.Method = "POST"
                 request.KeepAlive = True
                 ' The timeout is in milliseconds: 1000000 ms is 1000 seconds, about 16.7 minutes,
@@ -155,10 +155,10 @@ Partial Public Class frmPrincipal
             Dim _Resultado As String = JsonConvert.SerializeObject(lstSaprod01)
             Try
                 ServicePointManager.SecurityProtocol = DirectCast(3072, SecurityProtocolType) Or DirectCast(768, SecurityProtocolType) Or SecurityProtocolType.Tls
-                Dim _EndPoind As String = varUrl & "Saprod01Ws"
+                Dim endPoint As String = varUrl & "Saprod01Ws"
                 Dim encoding As New System.Text.UTF8Encoding
                 Dim data As Byte() = encoding.GetBytes(_Resultado)
-                Dim request As System.Net.HttpWebRequest = CType(System.Net.WebRequest.Create(_EndPoind), System.Net.HttpWebRequest)
+                Dim request As System.Net.HttpWebRequest = CType(System.Net.WebRequest.Create(endPoint), System.Net.HttpWebRequest)
                 request.Method = "POST"
                 request.KeepAlive = True
                 request.Timeout = 1000000
@@ -231,10 +231,10 @@ Partial Public Class frmPrincipal
                                 SecurityProtocolType) Or
                                 DirectCast(768, SecurityProtocolType) Or
                                 SecurityProtocolType.Tls
-                Dim _EndPoind As String = varUrl & "SaservWs"
+                Dim endPoint As String = varUrl & "SaservWs"
                 Dim encoding As New System.Text.UTF8Encoding
                 Dim data As Byte() = encoding.GetBytes(_Resultado)
-                Dim request As HttpWebRequest = CType(WebRequest.Create(_EndPoind), HttpWebRequest)
+                Dim request As HttpWebRequest = CType(WebRequest.Create(endPoint), HttpWebRequest)
                 request.Method = "POST"
                 request.KeepAlive = True
                 request.Timeout = 1000000
@@ -295,10 +295,10 @@ Partial Public Class frmPrincipal
                                 SecurityProtocolType) Or
                                 DirectCast(768, SecurityProtocolType) Or
                                 SecurityProtocolType.Tls
-                Dim _EndPoind As String = varUrl & "SadepoWs"
+                Dim endPoint As String = varUrl & "SadepoWs"
                 Dim encoding As New System.Text.UTF8Encoding
                 Dim data As Byte() = encoding.GetBytes(_Resultado)
-                Dim request As HttpWebRequest = CType(WebRequest.Create(_EndPoind), HttpWebRequest)
+                Dim request As HttpWebRequest = CType(WebRequest.Create(endPoint), HttpWebRequest)
                 request.Method = "POST"
                 request.KeepAlive = True
                 request.Timeout = 1000000

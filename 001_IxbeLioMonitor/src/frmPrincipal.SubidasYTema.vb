@@ -72,38 +72,38 @@ Partial Public Class frmPrincipal
                 stream.Write(data, 0, data.Length)
                 stream.Close()
 
-                Dim actDataWs As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
+                Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
 
-                Dim streamReadereActData As New StreamReader(actDataWs.GetResponseStream())
+                Dim reader As New StreamReader(response.GetResponseStream())
 
                 ' Only the first line of the body is parsed, so a JSON reply spread over several
                 ' lines fails in JObject.Parse and goes to the Catch.
-                Dim responseActData As String = streamReadereActData.ReadLine()
-                actDataWs.Close()
+                Dim respuestaTexto As String = reader.ReadLine()
+                response.Close()
 
                 ' Holds the top-level property values of the response in order: slot 0 is the
                 ' result code and slot 1 the message. A response with more than 111 properties
                 ' throws here and is logged by the Catch.
-                Dim activacion(110) As Object
+                Dim campos(110) As Object
 
-                Dim totalFields = JObject.Parse(responseActData).Children.ToList
+                Dim totalFields = JObject.Parse(respuestaTexto).Children.ToList
 
                 Dim j As Integer = 0
                 For Each item As JProperty In totalFields
-                    activacion(j) = item.Value
+                    campos(j) = item.Value
                     j += 1
                 Next
                 j = 0
 
                 ' Only these two codes write a log row; any other code is silent, and dataRefresh
                 ' still runs.
-                Select Case CStr(activacion(0))
+                Select Case CStr(campos(0))
                     Case "COD_000"
                         BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SATAXSRV','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                     Case "CODE_000"
                         ' Single quotes are doubled so the text stays inside the SQL string
                         ' literal. Fecha is stored as dd/MM/yyyy text, not as a date value.
-                        BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('TRY CATCH TABLA SATAXSRV - " & activacion(1).ToString().Replace("'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                        BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('TRY CATCH TABLA SATAXSRV - " & campos(1).ToString().Replace("'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 End Select
 
             Catch ex As Exception
@@ -172,13 +172,13 @@ Partial Public Class frmPrincipal
                 stream.Write(data, 0, data.Length)
                 stream.Close()
 
-                Dim actDataWs As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
+                Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
 
                 Dim respuestaDataWs As JObject
                 ' Unlike Upload_Sataxsrv, the whole body is read here, so multi-line JSON is
                 ' accepted.
-                respuestaDataWs = JObject.Parse(New StreamReader(actDataWs.GetResponseStream()).ReadToEnd())
-                actDataWs.Close()
+                respuestaDataWs = JObject.Parse(New StreamReader(response.GetResponseStream()).ReadToEnd())
+                response.Close()
 
                 ' Any reply other than COD_000 is logged from "mensaje". If that property is
                 ' missing, ToString throws and the Catch logs that exception instead.
@@ -238,11 +238,11 @@ Partial Public Class frmPrincipal
                 stream.Write(data, 0, data.Length)
                 stream.Close()
 
-                Dim actDataWs As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
+                Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
 
                 Dim respuestaDataWs As JObject
-                respuestaDataWs = JObject.Parse(New StreamReader(actDataWs.GetResponseStream()).ReadToEnd())
-                actDataWs.Close()
+                respuestaDataWs = JObject.Parse(New StreamReader(response.GetResponseStream()).ReadToEnd())
+                response.Close()
 
                 If respuestaDataWs.Item("success") = "COD_000" Then
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAZONA' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
