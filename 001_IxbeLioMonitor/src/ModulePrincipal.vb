@@ -161,14 +161,10 @@ Module ModulePrincipal
         Dim Simple3Des As New Simple3Des("<ENCRYPTION_KEY>")
         Dim NewFileFullPath As String = Environment.CurrentDirectory & "\configuracion.ini"
         Dim sw As New StreamWriter(NewFileFullPath)
-        Dim Server As String = varBDServer
-        Dim DBname As String = varBDName
-        Dim DBUserID As String = varBDUser
-        Dim DBPassword As String = varBDpass
-        sw.WriteLine(Server)
-        sw.WriteLine(DBname)
-        sw.WriteLine(DBUserID)
-        sw.WriteLine(Simple3Des.EncryptData(DBPassword))
+        sw.WriteLine(varBDServer)
+        sw.WriteLine(varBDName)
+        sw.WriteLine(varBDUser)
+        sw.WriteLine(Simple3Des.EncryptData(varBDpass))
         sw.WriteLine(varUrl)
         sw.Flush()
         sw.Close()
@@ -189,12 +185,6 @@ Module ModulePrincipal
         Dim IniFileFullPath As String = Environment.CurrentDirectory & "\configuracion.ini"
 
         If File.Exists(IniFileFullPath) = True Then
-
-            Dim Server As String
-            Dim DBname As String
-            Dim DBUserID As String
-            Dim DBPassword As String
-            Dim strFile As String
 
 
             Dim sr As New StreamReader(IniFileFullPath)
@@ -335,10 +325,7 @@ Module ModulePrincipal
     Public Function BuscarVersion()
         Try
             Dim url As String = UrlWeb & "BuscarVersion?codsistema=9"
-            Dim proxies() As String = New String() {""}
-            Dim client As New WebClient()
-            client.Encoding = System.Text.Encoding.UTF8
-            ServicePointManager.SecurityProtocol = CType(3072, SecurityProtocolType) Or CType(768, SecurityProtocolType) Or CType(192, SecurityProtocolType)
+            ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12 Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls
             Dim myWebRequest As WebRequest = WebRequest.Create(url)
             myWebRequest.Proxy = WebRequest.GetSystemWebProxy()
 
@@ -354,10 +341,7 @@ Module ModulePrincipal
 
             Dim varVersion As String = ""
 
-            Dim i As Integer = 0
             For Each item In DirectCast(obj, System.Collections.IEnumerable)
-
-                i = i + 1
 
                 Dim Resultados As String = item.ToString()
                 Dim jResult As JObject = JObject.Parse(Resultados)

@@ -29,8 +29,7 @@ Public NotInheritable Class SplashIxbeLio
         Dim VersionSistema As String = BuscarVersion()
 
 
-        Dim constest As String = lblVersion.Text
-        Select Case constest
+        Select Case lblVersion.Text
             Case "8.0.0.1"
                 ' This log table goes in the main database (CadenaConex), not in a branch. It is
                 ' created once per start, before the branch loop.

@@ -281,7 +281,6 @@ Partial Public Class frmPrincipal
         ' Preparar envio masivo Sapart 17/12/2022
 
         Dim dtSapart As DataTable
-        dtSapart = New DataTable
         dtSapart = BaseDatos.HacerQuery("SELECT CodProd,NroUnico,IsNull(CodAlte,'') As CodAlte,Cantidad,EsUnid,EsServ,EsFijo,'I' As Evento FROM SAPART ", CadenaConex)
         If dtSapart.Rows.Count > 0 Then
             Dim Lista_Sapart As List(Of SapartDetails) = New List(Of SapartDetails)()
@@ -335,7 +334,7 @@ Partial Public Class frmPrincipal
             Catch ex As Exception
                 ' Doubling single quotes lets the exception text sit inside the SQL string
                 ' literal. The log then holds the bare message, without the table name.
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
         End If
     End Sub
@@ -382,7 +381,7 @@ Partial Public Class frmPrincipal
                     BaseDatos.InsertarLog(CStr(Respuesta("mensaje")), CadenaConex)
                 End If
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
         End If
     End Sub
@@ -430,7 +429,7 @@ Partial Public Class frmPrincipal
                     BaseDatos.InsertarLog(CStr(Respuesta("mensaje")), CadenaConex)
                 End If
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
         End If
     End Sub

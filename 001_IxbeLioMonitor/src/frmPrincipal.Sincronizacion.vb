@@ -275,7 +275,7 @@ Partial Public Class frmPrincipal
                     End If
 
                 Catch ex As Exception
-                    HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                    HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 End Try
 
             End If
@@ -309,7 +309,6 @@ Partial Public Class frmPrincipal
 
             Next
 
-            Dim success As String = ""
             Dim JSONstr As String = JsonConvert.SerializeObject(lstSaexis)
 
             Try
@@ -336,8 +335,6 @@ Partial Public Class frmPrincipal
                 Dim echo As String = New StreamReader(response.GetResponseStream()).ReadToEnd
                 response.Close()
 
-                success = echo
-
                 Try
 
                     Dim normalModelObj As JObject = JObject.Parse(echo)
@@ -359,7 +356,7 @@ Partial Public Class frmPrincipal
             Catch ex As Exception
                 ' Network and HTTP failures are logged and swallowed, so the next table's upload
                 ' still runs.
-                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
 
         End If
@@ -426,7 +423,7 @@ Partial Public Class frmPrincipal
                 End If
 
             Catch ex As Exception
-                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
 
         End If

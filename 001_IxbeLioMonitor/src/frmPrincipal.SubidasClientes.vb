@@ -79,8 +79,7 @@ Partial Public Class frmPrincipal
 
                 Dim mensaje() As Object = New Object(110) {}
                 Dim children = JObject.Parse(respuestaTexto).Children.ToList
-                ' Nothing for an Integer is 0, so filling starts at mensaje(0).
-                Dim i As Integer = Nothing
+                Dim i As Integer = 0
                 ' Properties are read by position, not by name. The first value must be the status
                 ' code and the second the message text. More than 111 properties overflow mensaje
                 ' and end in the Catch.
@@ -88,7 +87,6 @@ Partial Public Class frmPrincipal
                     mensaje(i) = x.Value
                     i = i + 1
                 Next
-                i = Nothing
 
                 ' Only these two codes write a log row; any other code is silently ignored. With
                 ' an empty object mensaje(0) stays Nothing, CStr gives "", and nothing is logged
@@ -107,7 +105,7 @@ Partial Public Class frmPrincipal
             Catch ex As Exception
                 ' Quotes are doubled so an apostrophe in the message cannot end the SQL literal
                 ' and make the INSERT itself fail.
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString(), "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
         End If
 
@@ -170,12 +168,11 @@ Partial Public Class frmPrincipal
 
                 Dim mensaje() As Object = New Object(110) {}
                 Dim children = JObject.Parse(respuestaTexto).Children.ToList
-                Dim i As Integer = Nothing
+                Dim i As Integer = 0
                 For Each x As JProperty In children
                     mensaje(i) = x.Value
                     i = i + 1
                 Next
-                i = Nothing
 
                 Select Case CStr(mensaje(0))
                     Case "COD_000"
@@ -185,7 +182,7 @@ Partial Public Class frmPrincipal
                 End Select
 
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString(), "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
         End If
 
@@ -236,12 +233,11 @@ Partial Public Class frmPrincipal
 
                 Dim mensaje() As Object = New Object(110) {}
                 Dim children = JObject.Parse(respuestaTexto).Children.ToList
-                Dim i As Integer = Nothing
+                Dim i As Integer = 0
                 For Each x As JProperty In children
                     mensaje(i) = x.Value
                     i = i + 1
                 Next
-                i = Nothing
 
                 Select Case CStr(mensaje(0))
                     Case "COD_000"
@@ -251,7 +247,7 @@ Partial Public Class frmPrincipal
                 End Select
 
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString(), "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
         End If
 
@@ -314,7 +310,7 @@ Partial Public Class frmPrincipal
                 End If
 
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
         End If
 
@@ -365,12 +361,11 @@ Partial Public Class frmPrincipal
 
                 Dim mensaje() As Object = New Object(110) {}
                 Dim children = JObject.Parse(respuestaTexto).Children.ToList
-                Dim i As Integer = Nothing
+                Dim i As Integer = 0
                 For Each x As JProperty In children
                     mensaje(i) = x.Value
                     i = i + 1
                 Next
-                i = Nothing
 
                 Select Case CStr(mensaje(0))
                     Case "COD_000"
@@ -380,7 +375,7 @@ Partial Public Class frmPrincipal
                 End Select
 
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString(), "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
         End If
 

@@ -74,7 +74,7 @@ Partial Public Class frmPrincipal
             Try
                 ' The flags are ORed, so every listed protocol stays enabled. This sets a
                 ' process-wide value that every later request in the application also uses.
-                ServicePointManager.SecurityProtocol = DirectCast(3072, SecurityProtocolType) Or DirectCast(768, SecurityProtocolType) Or SecurityProtocolType.Tls
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12 Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls
                 Dim endPoint As String = varUrl & "SaprodWs"
                 Dim encoding As New System.Text.UTF8Encoding
                 Dim data As Byte() = encoding.GetBytes(_Resultado)
@@ -108,7 +108,6 @@ Partial Public Class frmPrincipal
                     MyCampos(l) = item.Value
                     l = l + 1
                 Next
-                l = 0
                 ' Only these two codes write a log row. Any other status value records nothing,
                 ' though the display is still refreshed.
                 Select Case CStr(MyCampos(0))
@@ -121,7 +120,7 @@ Partial Public Class frmPrincipal
             Catch ex As Exception
                 ' Doubling single quotes lets the text sit inside the SQL literal. For example,
                 ' can't becomes can''t.
-                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString(), "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
         End If
         ' Runs after both the success and the error paths, and also when no rows were found.
@@ -154,7 +153,7 @@ Partial Public Class frmPrincipal
             Next
             Dim _Resultado As String = JsonConvert.SerializeObject(lstSaprod01)
             Try
-                ServicePointManager.SecurityProtocol = DirectCast(3072, SecurityProtocolType) Or DirectCast(768, SecurityProtocolType) Or SecurityProtocolType.Tls
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12 Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls
                 Dim endPoint As String = varUrl & "Saprod01Ws"
                 Dim encoding As New System.Text.UTF8Encoding
                 Dim data As Byte() = encoding.GetBytes(_Resultado)
@@ -179,7 +178,6 @@ Partial Public Class frmPrincipal
                     MyCampos(l) = item.Value
                     l = l + 1
                 Next
-                l = 0
                 ' Same positional reply handling as the SAPROD upload. The first property is the
                 ' status and the second is the message.
                 Select Case CStr(MyCampos(0))
@@ -189,7 +187,7 @@ Partial Public Class frmPrincipal
                         HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('TRY CATCH TABLA SAPROD_01 - " & Replace(MyCampos(1).ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 End Select
             Catch ex As Exception
-                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString(), "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
         End If
         dataRefresh()
@@ -227,9 +225,8 @@ Partial Public Class frmPrincipal
             Dim _Resultado As String = JsonConvert.SerializeObject(_lstSaserv)
 
             Try
-                ServicePointManager.SecurityProtocol = DirectCast(3072,
-                                SecurityProtocolType) Or
-                                DirectCast(768, SecurityProtocolType) Or
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12 Or
+                                SecurityProtocolType.Tls11 Or
                                 SecurityProtocolType.Tls
                 Dim endPoint As String = varUrl & "SaservWs"
                 Dim encoding As New System.Text.UTF8Encoding
@@ -266,7 +263,7 @@ Partial Public Class frmPrincipal
                 End If
 
             Catch ex As Exception
-                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
 
         End If
@@ -291,9 +288,8 @@ Partial Public Class frmPrincipal
             Dim _Resultado As String = JsonConvert.SerializeObject(_lstSadepo)
 
             Try
-                ServicePointManager.SecurityProtocol = DirectCast(3072,
-                                SecurityProtocolType) Or
-                                DirectCast(768, SecurityProtocolType) Or
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12 Or
+                                SecurityProtocolType.Tls11 Or
                                 SecurityProtocolType.Tls
                 Dim endPoint As String = varUrl & "SadepoWs"
                 Dim encoding As New System.Text.UTF8Encoding
@@ -323,7 +319,7 @@ Partial Public Class frmPrincipal
                 End If
 
             Catch ex As Exception
-                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
 
         End If

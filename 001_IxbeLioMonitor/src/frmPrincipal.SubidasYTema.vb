@@ -52,11 +52,9 @@ Partial Public Class frmPrincipal
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
                 Dim strUrlReq As String = varUrl + "SataxsrvWs"
-                Dim postData As String = json
-
                 ' ContentLength must count UTF-8 bytes, not characters. For example, "ñ" is one
                 ' character but two bytes.
-                Dim data As Byte() = New UTF8Encoding().GetBytes(postData)
+                Dim data As Byte() = New UTF8Encoding().GetBytes(json)
 
                 Dim request As HttpWebRequest = DirectCast(WebRequest.Create(strUrlReq), HttpWebRequest)
                 request.Method = "POST"
@@ -93,7 +91,6 @@ Partial Public Class frmPrincipal
                     campos(j) = item.Value
                     j += 1
                 Next
-                j = 0
 
                 ' Only these two codes write a log row; any other code is silent, and dataRefresh
                 ' still runs.
@@ -107,8 +104,8 @@ Partial Public Class frmPrincipal
                 End Select
 
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString().Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
-                RegistrarLog(ex.Message.ToString())
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                RegistrarLog(ex.Message)
                 RegistrarLog(ex.ToString())
             End Try
         End If
@@ -156,9 +153,7 @@ Partial Public Class frmPrincipal
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
                 Dim strUrlReq As String = varUrl + "SaacxcWs"
-                Dim postData As String = json
-
-                Dim data As Byte() = New UTF8Encoding().GetBytes(postData)
+                Dim data As Byte() = New UTF8Encoding().GetBytes(json)
 
                 Dim request As HttpWebRequest = DirectCast(WebRequest.Create(strUrlReq), HttpWebRequest)
                 request.Method = "POST"
@@ -189,8 +184,8 @@ Partial Public Class frmPrincipal
                 End If
 
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString().Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
-                RegistrarLog(ex.Message.ToString())
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                RegistrarLog(ex.Message)
                 RegistrarLog(ex.ToString())
             End Try
         End If
@@ -222,9 +217,7 @@ Partial Public Class frmPrincipal
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
                 Dim strUrlReq As String = varUrl + "SazonaWs"
-                Dim postData As String = json
-
-                Dim data As Byte() = New UTF8Encoding().GetBytes(postData)
+                Dim data As Byte() = New UTF8Encoding().GetBytes(json)
 
                 Dim request As HttpWebRequest = DirectCast(WebRequest.Create(strUrlReq), HttpWebRequest)
                 request.Method = "POST"
@@ -253,7 +246,7 @@ Partial Public Class frmPrincipal
             Catch ex As Exception
                 ' Errors here go only to the log table; RegistrarLog is not called, unlike the
                 ' other two uploads.
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString().Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
         End If
         dataRefresh()
