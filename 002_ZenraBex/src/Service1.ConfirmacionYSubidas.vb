@@ -53,7 +53,7 @@ Partial Public Class Service1
         objreader.Close()
         ' Holds the response's property values in order, with 111 slots; a response with more
         ' properties throws, and the Catch logs it.
-        Dim dfxf(110)
+        Dim campos(110)
 
         Dim strJson As String = contenidoweb
 
@@ -64,14 +64,14 @@ Partial Public Class Service1
             Dim cont As Integer = 0
 
             For Each item In properties
-                dfxf(cont) = item.Value
+                campos(cont) = item.Value
                 cont = cont + 1
             Next
 
             Dim success As String
             ' The status is taken from the first property of the response, so the service must put
             ' it first.
-            success = dfxf(0)
+            success = campos(0)
 
             ' Only these two exact codes write a log row; any other value leaves no trace.
             If success = "COD_000" Then

@@ -15,7 +15,7 @@ Partial Public Class Service1
     Private Sub Download_Saprod()
 
         Try
-            Dim ConnectionString As String = varUrl + "DownloadSaprodWs"
+            Dim url As String = varUrl + "DownloadSaprodWs"
             Dim Paramet(0) As String
             Paramet(0) = ""
 
@@ -23,7 +23,7 @@ Partial Public Class Service1
             wclient2.Encoding = System.Text.Encoding.UTF8
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
-            Dim request2 As WebRequest = WebRequest.Create(ConnectionString)
+            Dim request2 As WebRequest = WebRequest.Create(url)
             request2.Proxy = WebRequest.GetSystemWebProxy()
             request2.Method = "GET"
 
@@ -200,7 +200,7 @@ Partial Public Class Service1
     Private Sub Download_Saprod10()
 
         Try
-            Dim ConnectionString As String = varUrl + "DownloadSaprod10Ws"
+            Dim url As String = varUrl + "DownloadSaprod10Ws"
             Dim Paramet(0) As String
             Paramet(0) = ""
 
@@ -208,7 +208,7 @@ Partial Public Class Service1
             wclient2.Encoding = System.Text.Encoding.UTF8
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
-            Dim request2 As WebRequest = WebRequest.Create(ConnectionString)
+            Dim request2 As WebRequest = WebRequest.Create(url)
             request2.Proxy = WebRequest.GetSystemWebProxy()
             request2.Method = "GET"
 
@@ -301,7 +301,7 @@ Partial Public Class Service1
     Private Sub Download_Sacodbar()
 
         Try
-            Dim ConnectionString As String = varUrl + "DownloadSacodbarWs"
+            Dim url As String = varUrl + "DownloadSacodbarWs"
             Dim Paramet(0) As String
             Paramet(0) = ""
 
@@ -309,7 +309,7 @@ Partial Public Class Service1
             wclient2.Encoding = System.Text.Encoding.UTF8
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
-            Dim request2 As WebRequest = WebRequest.Create(ConnectionString)
+            Dim request2 As WebRequest = WebRequest.Create(url)
             request2.Proxy = WebRequest.GetSystemWebProxy()
             request2.Method = "GET"
 

@@ -106,30 +106,30 @@ Partial Public Class Service1
                 System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
                 Dim Url As String = varUrl & "SaexisWs"
                 Dim byteData As Byte() = New UTF8Encoding().GetBytes(json)
-                Dim httpRequestPP As HttpWebRequest
-                httpRequestPP = WebRequest.Create(Url)
-                httpRequestPP.Method = "POST"
-                httpRequestPP.KeepAlive = True
+                Dim httpRequest As HttpWebRequest
+                httpRequest = WebRequest.Create(Url)
+                httpRequest.Method = "POST"
+                httpRequest.KeepAlive = True
                 ' Timeout is in milliseconds, so 1000000 allows about 16.7 minutes for the
                 ' connection and response before the catch below runs.
-                httpRequestPP.Timeout = 1000000
-                httpRequestPP.ContentType = "application/json"
-                httpRequestPP.UserAgent = "Mozilla/5.0 (Windows; U; Windows NT 6.1; ru; rv:1.9.2.3) Gecko/20100401 Firefox/4.0 (.NET CLR 3.5.30729)"
+                httpRequest.Timeout = 1000000
+                httpRequest.ContentType = "application/json"
+                httpRequest.UserAgent = "Mozilla/5.0 (Windows; U; Windows NT 6.1; ru; rv:1.9.2.3) Gecko/20100401 Firefox/4.0 (.NET CLR 3.5.30729)"
                 ' ContentLength must be the UTF-8 byte count, not json.Length. Accented characters
                 ' take two bytes each, so the two can differ.
-                httpRequestPP.ContentLength = byteData.Length
-                Dim postreqstream As Stream = httpRequestPP.GetRequestStream()
+                httpRequest.ContentLength = byteData.Length
+                Dim postreqstream As Stream = httpRequest.GetRequestStream()
                 postreqstream.Write(byteData, 0, byteData.Length)
                 postreqstream.Close()
-                Dim httpresponsePP As HttpWebResponse = httpRequestPP.GetResponse()
+                Dim httpResponse As HttpWebResponse = httpRequest.GetResponse()
                 ' The whole body must be one JSON object. Anything else makes JObject.Parse throw,
                 ' and the catch logs the message.
-                Dim objJsonPP As JObject = JObject.Parse((New StreamReader(httpresponsePP.GetResponseStream)).ReadToEnd)
-                httpresponsePP.Close()
+                Dim objJson As JObject = JObject.Parse((New StreamReader(httpResponse.GetResponseStream)).ReadToEnd)
+                httpResponse.Close()
                 ' Only the exact string "COD_000" in "success" counts as success. If the error
                 ' reply has no "mensaje", the ToString call throws and the catch logs that
                 ' instead.
-                If CStr(objJsonPP.Item("success")) = "COD_000" Then
+                If CStr(objJson.Item("success")) = "COD_000" Then
                     ' The queue rows leave DsPedSaExis only once the web service has taken them; after
                     ' an error reply or a failed POST they stay for the next run.
                     For i As Integer = 0 To dtExis.Rows.Count - 1
@@ -137,7 +137,7 @@ Partial Public Class Service1
                     Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAEXIS' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
-                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(objJsonPP.Item("mensaje").ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(objJson.Item("mensaje").ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 End If
             Catch ex As Exception
                 ' This upload also writes the exception to RegistrarLog, besides the database log.
@@ -174,30 +174,30 @@ Partial Public Class Service1
                 System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
                 Dim Url As String = varUrl & "Saprod01Ws"
                 Dim byteData As Byte() = New UTF8Encoding().GetBytes(json)
-                Dim httpRequestPP As HttpWebRequest
-                httpRequestPP = WebRequest.Create(Url)
-                httpRequestPP.Method = "POST"
-                httpRequestPP.KeepAlive = True
-                httpRequestPP.Timeout = 1000000
-                httpRequestPP.ContentType = "application/json"
-                httpRequestPP.UserAgent = "Mozilla/5.0 (Windows; U; Windows NT 6.1; ru; rv:1.9.2.3) Gecko/20100401 Firefox/4.0 (.NET CLR 3.5.30729)"
-                httpRequestPP.ContentLength = byteData.Length
-                Dim postreqstream As Stream = httpRequestPP.GetRequestStream()
+                Dim httpRequest As HttpWebRequest
+                httpRequest = WebRequest.Create(Url)
+                httpRequest.Method = "POST"
+                httpRequest.KeepAlive = True
+                httpRequest.Timeout = 1000000
+                httpRequest.ContentType = "application/json"
+                httpRequest.UserAgent = "Mozilla/5.0 (Windows; U; Windows NT 6.1; ru; rv:1.9.2.3) Gecko/20100401 Firefox/4.0 (.NET CLR 3.5.30729)"
+                httpRequest.ContentLength = byteData.Length
+                Dim postreqstream As Stream = httpRequest.GetRequestStream()
                 postreqstream.Write(byteData, 0, byteData.Length)
                 postreqstream.Close()
-                Dim httpresponsePP As HttpWebResponse = httpRequestPP.GetResponse()
+                Dim httpResponse As HttpWebResponse = httpRequest.GetResponse()
                 ' The same response rules as the stock upload apply: a JSON object, "COD_000" for
                 ' success, otherwise "mensaje" is logged.
-                Dim objJsonPP As JObject = JObject.Parse((New StreamReader(httpresponsePP.GetResponseStream)).ReadToEnd)
-                httpresponsePP.Close()
-                If CStr(objJsonPP.Item("success")) = "COD_000" Then
+                Dim objJson As JObject = JObject.Parse((New StreamReader(httpResponse.GetResponseStream)).ReadToEnd)
+                httpResponse.Close()
+                If CStr(objJson.Item("success")) = "COD_000" Then
                     ' As in the stock upload, the queue rows leave only once the batch is accepted.
                     For i As Integer = 0 To dtProd.Rows.Count - 1
                         BaseDatos.NonQuery("DELETE DsPedSaProd01 WHERE Id='" & dtProd.Rows(i)("Id") & "' ", CadenaConex)
                     Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAPROD_01' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
-                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(objJsonPP.Item("mensaje").ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(objJson.Item("mensaje").ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 End If
             Catch ex As Exception
                 BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
@@ -236,27 +236,27 @@ Partial Public Class Service1
                 System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
                 Dim Url As String = varUrl & "SaservWs"
                 Dim byteData As Byte() = New UTF8Encoding().GetBytes(json)
-                Dim httpRequestPP As HttpWebRequest
-                httpRequestPP = WebRequest.Create(Url)
-                httpRequestPP.Method = "POST"
-                httpRequestPP.KeepAlive = True
-                httpRequestPP.Timeout = 1000000
-                httpRequestPP.ContentType = "application/json"
-                httpRequestPP.UserAgent = "Mozilla/5.0 (Windows; U; Windows NT 6.1; ru; rv:1.9.2.3) Gecko/20100401 Firefox/4.0 (.NET CLR 3.5.30729)"
-                httpRequestPP.ContentLength = byteData.Length
-                Dim postreqstream As Stream = httpRequestPP.GetRequestStream()
+                Dim httpRequest As HttpWebRequest
+                httpRequest = WebRequest.Create(Url)
+                httpRequest.Method = "POST"
+                httpRequest.KeepAlive = True
+                httpRequest.Timeout = 1000000
+                httpRequest.ContentType = "application/json"
+                httpRequest.UserAgent = "Mozilla/5.0 (Windows; U; Windows NT 6.1; ru; rv:1.9.2.3) Gecko/20100401 Firefox/4.0 (.NET CLR 3.5.30729)"
+                httpRequest.ContentLength = byteData.Length
+                Dim postreqstream As Stream = httpRequest.GetRequestStream()
                 postreqstream.Write(byteData, 0, byteData.Length)
                 postreqstream.Close()
-                Dim httpresponsePP As HttpWebResponse = httpRequestPP.GetResponse()
-                Dim objJsonPP As JObject = JObject.Parse((New StreamReader(httpresponsePP.GetResponseStream)).ReadToEnd)
-                httpresponsePP.Close()
-                If CStr(objJsonPP.Item("success")) = "COD_000" Then
+                Dim httpResponse As HttpWebResponse = httpRequest.GetResponse()
+                Dim objJson As JObject = JObject.Parse((New StreamReader(httpResponse.GetResponseStream)).ReadToEnd)
+                httpResponse.Close()
+                If CStr(objJson.Item("success")) = "COD_000" Then
                     For i As Integer = 0 To dtServ.Rows.Count - 1
                         BaseDatos.NonQuery("DELETE DsPedSaServ WHERE Id='" & dtServ.Rows(i)("Id") & "' ", CadenaConex)
                     Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SASERV' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
-                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(objJsonPP.Item("mensaje").ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(objJson.Item("mensaje").ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 End If
             Catch ex As Exception
                 BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
@@ -284,27 +284,27 @@ Partial Public Class Service1
                 System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
                 Dim Url As String = varUrl & "SavendWs"
                 Dim byteData As Byte() = New UTF8Encoding().GetBytes(json)
-                Dim httpRequestPP As HttpWebRequest
-                httpRequestPP = WebRequest.Create(Url)
-                httpRequestPP.Method = "POST"
-                httpRequestPP.KeepAlive = True
-                httpRequestPP.Timeout = 1000000
-                httpRequestPP.ContentType = "application/json"
-                httpRequestPP.UserAgent = "Mozilla/5.0 (Windows; U; Windows NT 6.1; ru; rv:1.9.2.3) Gecko/20100401 Firefox/4.0 (.NET CLR 3.5.30729)"
-                httpRequestPP.ContentLength = byteData.Length
-                Dim postreqstream As Stream = httpRequestPP.GetRequestStream()
+                Dim httpRequest As HttpWebRequest
+                httpRequest = WebRequest.Create(Url)
+                httpRequest.Method = "POST"
+                httpRequest.KeepAlive = True
+                httpRequest.Timeout = 1000000
+                httpRequest.ContentType = "application/json"
+                httpRequest.UserAgent = "Mozilla/5.0 (Windows; U; Windows NT 6.1; ru; rv:1.9.2.3) Gecko/20100401 Firefox/4.0 (.NET CLR 3.5.30729)"
+                httpRequest.ContentLength = byteData.Length
+                Dim postreqstream As Stream = httpRequest.GetRequestStream()
                 postreqstream.Write(byteData, 0, byteData.Length)
                 postreqstream.Close()
-                Dim httpresponsePP As HttpWebResponse = httpRequestPP.GetResponse()
-                Dim objJsonPP As JObject = JObject.Parse((New StreamReader(httpresponsePP.GetResponseStream)).ReadToEnd)
-                httpresponsePP.Close()
-                If CStr(objJsonPP.Item("success")) = "COD_000" Then
+                Dim httpResponse As HttpWebResponse = httpRequest.GetResponse()
+                Dim objJson As JObject = JObject.Parse((New StreamReader(httpResponse.GetResponseStream)).ReadToEnd)
+                httpResponse.Close()
+                If CStr(objJson.Item("success")) = "COD_000" Then
                     For i As Integer = 0 To dtVend.Rows.Count - 1
                         BaseDatos.NonQuery("DELETE DsPedSaVend WHERE Id='" & dtVend.Rows(i)("Id") & "' ", CadenaConex)
                     Next
                     BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAVEND' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
-                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(objJsonPP.Item("mensaje").ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(objJson.Item("mensaje").ToString, "'", "''") & "' ,'" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 End If
             Catch ex As Exception
                 BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)

@@ -61,9 +61,9 @@ Partial Public Class Service1
                 postreqstream.Write(byteData, 0, byteData.Length)
                 postreqstream.Close()
                 Dim response As Net.HttpWebResponse = request.GetResponse()
-                Dim responseString = response.GetResponseStream()
-                Dim srRequest As New StreamReader(responseString)
-                Dim NuevoResultado = srRequest.ReadToEnd
+                Dim responseStream = response.GetResponseStream()
+                Dim srResponse As New StreamReader(responseStream)
+                Dim NuevoResultado = srResponse.ReadToEnd
                 response.Close()
                 Dim nresult As New JObject
                 nresult = JObject.Parse(NuevoResultado)
@@ -137,12 +137,12 @@ Partial Public Class Service1
                 postreqstream.Write(byteData, 0, byteData.Length)
                 postreqstream.Close()
                 Dim response As Net.HttpWebResponse = request.GetResponse()
-                Dim responseString = response.GetResponseStream()
-                Dim srRequest As New StreamReader(responseString)
+                Dim responseStream = response.GetResponseStream()
+                Dim srResponse As New StreamReader(responseStream)
                 Dim result As String
                 ' ReadLine takes only the first line, so the reply must be JSON on one line. A
                 ' body spread over several lines fails to parse.
-                result = srRequest.ReadLine
+                result = srResponse.ReadLine
                 response.Close()
                 Dim r(110) As Object, nlist As List(Of JToken)
                 nlist = New List(Of JToken)(JObject.Parse(result).Children)
@@ -215,11 +215,11 @@ Partial Public Class Service1
                 postreqstream.Write(byteData, 0, byteData.Length)
                 postreqstream.Close()
                 Dim response As Net.HttpWebResponse = request.GetResponse()
-                Dim responseString = response.GetResponseStream()
-                Dim srRequest As New StreamReader(responseString)
+                Dim responseStream = response.GetResponseStream()
+                Dim srResponse As New StreamReader(responseStream)
                 Dim result As String
                 ' Only the first line of the reply is parsed.
-                result = srRequest.ReadLine
+                result = srResponse.ReadLine
                 response.Close()
                 Dim r(110) As Object, nlist As List(Of JToken)
                 nlist = New List(Of JToken)(JObject.Parse(result).Children)

@@ -19,19 +19,19 @@ Partial Public Class Service1
     Private Sub Upload_Saprod()
 
         Dim DtSaprod As DataTable = BaseDatos.HacerQuery("SELECT TOP 1000 Id,CodProd,Descrip,CodInst,Activo,Descrip2,Descrip3,Refere,Marca,Unidad,UndEmpaq,CantEmpaq,Precio1,Precio2,Precio3,PrecioU,PrecioU2,PrecioU3,CostAct,CostPro,CostAnt,Existen,ExUnidad,Compro,Pedido,Minimo,Maximo,Tara,DEsComp,DEsComi,DEsSeri,DEsLote,DEsVence,EsImport,EsExento,EsEnser,EsOferta,EsPesa,EsEmpaque,ExDecimal,DiasEntr,Peso,Volumen,UndVol,EsReten,DiasTole,Evento FROM DsPedSaProd ORDER BY Id", CadenaConex)
-        Dim ListaPedidos As List(Of SaprodDetails)
+        Dim ListaSaprod As List(Of SaprodDetails)
 
         ' With an empty table nothing is sent and nothing is logged.
         If DtSaprod.Rows.Count > 0 Then
 
-            ListaPedidos = New List(Of SaprodDetails)()
+            ListaSaprod = New List(Of SaprodDetails)()
 
             For i As Integer = 0 To DtSaprod.Rows.Count - 1
                 ' Only the text columns wrapped in IIf are mapped from DBNull to an empty string;
                 ' the others are assigned as read. CStr throws on a DBNull CodProd, and this loop
                 ' runs outside the Try, so such a row ends the method unlogged, before any row is
                 ' deleted.
-                ListaPedidos.Add(New SaprodDetails() With {
+                ListaSaprod.Add(New SaprodDetails() With {
                     .CodProd = CStr(DtSaprod.Rows(i)("CodProd")),
                     .Descrip = IIf(IsDBNull(DtSaprod.Rows(i)("Descrip")), "", DtSaprod.Rows(i)("Descrip")),
                     .CodInst = DtSaprod.Rows(i)("CodInst"),
@@ -81,7 +81,7 @@ Partial Public Class Service1
                 })
             Next
 
-            Dim JSON As String = JsonConvert.SerializeObject(ListaPedidos)
+            Dim JSON As String = JsonConvert.SerializeObject(ListaSaprod)
 
             Try
 
@@ -174,14 +174,14 @@ Partial Public Class Service1
     Private Sub Upload_Saprod_10()
 
         Dim DtSaprod_10 As DataTable = BaseDatos.HacerQuery("SELECT * from SAPROD_10 ", CadenaConex)
-        Dim ListaPedidos As List(Of Saprod_10Details)
+        Dim ListaSaprod_10 As List(Of Saprod_10Details)
 
         If DtSaprod_10.Rows.Count > 0 Then
 
-            ListaPedidos = New List(Of Saprod_10Details)()
+            ListaSaprod_10 = New List(Of Saprod_10Details)()
 
             For i As Integer = 0 To DtSaprod_10.Rows.Count - 1
-                ListaPedidos.Add(New Saprod_10Details() With {
+                ListaSaprod_10.Add(New Saprod_10Details() With {
                     .CodProd = CStr(DtSaprod_10.Rows(i)("CodProd")),
                     .Dolar = DtSaprod_10.Rows(i)("Dolar"),
                     .Pvpdolar1 = DtSaprod_10.Rows(i)("Pvpdolar1"),
@@ -196,7 +196,7 @@ Partial Public Class Service1
                 })
             Next
 
-            Dim JSON As String = JsonConvert.SerializeObject(ListaPedidos)
+            Dim JSON As String = JsonConvert.SerializeObject(ListaSaprod_10)
 
             Try
 
@@ -265,20 +265,20 @@ Partial Public Class Service1
     Private Sub Upload_Sacodbar()
 
         Dim Dtsacodbar As DataTable = BaseDatos.HacerQuery("SELECT * from SACODBAR ", CadenaConex)
-        Dim ListaPedidos As List(Of SacodbarDetails)
+        Dim ListaSacodbar As List(Of SacodbarDetails)
 
         If Dtsacodbar.Rows.Count > 0 Then
 
-            ListaPedidos = New List(Of SacodbarDetails)()
+            ListaSacodbar = New List(Of SacodbarDetails)()
 
             For i As Integer = 0 To Dtsacodbar.Rows.Count - 1
-                ListaPedidos.Add(New SacodbarDetails() With {
+                ListaSacodbar.Add(New SacodbarDetails() With {
                     .CodAlte = CStr(Dtsacodbar.Rows(i)("CodAlte")),
                     .CodProd = CStr(Dtsacodbar.Rows(i)("CodProd"))
                 })
             Next
 
-            Dim JSON As String = JsonConvert.SerializeObject(ListaPedidos)
+            Dim JSON As String = JsonConvert.SerializeObject(ListaSacodbar)
 
             Try
 
