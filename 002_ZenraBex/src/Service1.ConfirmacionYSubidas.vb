@@ -29,11 +29,7 @@ Partial Public Class Service1
         Dim varparametros As String
         varparametros = varUrl & "getUpdatePedido?tipofac=" & tipofac & "&numerod=" & numerod
 
-        Dim myparametros() As String = {""}
         Dim contenidoweb As String
-        Dim wc As New System.Net.WebClient
-
-        wc.Encoding = System.Text.Encoding.UTF8
         ' This setting applies to the whole process, so it also affects every later request, not
         ' just this one.
         System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
@@ -55,9 +51,7 @@ Partial Public Class Service1
         ' properties throws, and the Catch logs it.
         Dim campos(110)
 
-        Dim strJson As String = contenidoweb
-
-            Dim jsonObj As JObject = Newtonsoft.Json.Linq.JObject.Parse(strJson)
+            Dim jsonObj As JObject = Newtonsoft.Json.Linq.JObject.Parse(contenidoweb)
             Dim properties As List(Of JToken) = jsonObj.Children().ToList
             Dim item As JProperty
 
@@ -84,7 +78,7 @@ Partial Public Class Service1
         Catch ex As Exception
 
             ' Quotes in the message are doubled so the SQL string literal stays intact.
-            HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString().Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+            HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
         End Try
 
@@ -174,7 +168,7 @@ Partial Public Class Service1
 
                 Catch ex As Exception
 
-                    HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString().Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                    HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
                 End Try
             End If
@@ -287,7 +281,7 @@ Partial Public Class Service1
 
             Catch ex As Exception
 
-                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString().Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
             End Try
 

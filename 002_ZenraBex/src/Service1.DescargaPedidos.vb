@@ -12,19 +12,13 @@ Partial Public Class Service1
         Try
 
             Dim urlws As String = varUrl + "DownloadPedidosWs"
-            Dim postData(0) As String
-            postData(0) = ""
-
-
-            Dim httpRequest As New WebClient()
-            httpRequest.Encoding = Encoding.UTF8
 
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
-            Dim httpRequest2 As WebRequest = WebRequest.Create(urlws)
-            httpRequest2.Proxy = WebRequest.GetSystemWebProxy()
-            httpRequest2.Method = "GET"
-            httpRequest2.Timeout = 1000000
-            Dim dataStream As Stream = httpRequest2.GetResponse().GetResponseStream()
+            Dim httpRequest As WebRequest = WebRequest.Create(urlws)
+            httpRequest.Proxy = WebRequest.GetSystemWebProxy()
+            httpRequest.Method = "GET"
+            httpRequest.Timeout = 1000000
+            Dim dataStream As Stream = httpRequest.GetResponse().GetResponseStream()
 
             Dim reader As New StreamReader(dataStream)
             Dim responseFromServer As Object
@@ -323,7 +317,7 @@ Partial Public Class Service1
 
         Catch ex As Exception
             Call ModulePrincipal.RegistrarLog("Pedidos Exception: " + ex.Message)
-            BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+            BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
         End Try
     End Sub
 

@@ -16,24 +16,19 @@ Partial Public Class Service1
 
         Try
             Dim url As String = varUrl + "DownloadSaprodWs"
-            Dim Paramet(0) As String
-            Paramet(0) = ""
-
-            Dim wclient2 As New WebClient
-            wclient2.Encoding = System.Text.Encoding.UTF8
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
-            Dim request2 As WebRequest = WebRequest.Create(url)
-            request2.Proxy = WebRequest.GetSystemWebProxy()
-            request2.Method = "GET"
+            Dim request As WebRequest = WebRequest.Create(url)
+            request.Proxy = WebRequest.GetSystemWebProxy()
+            request.Method = "GET"
 
-            Dim stream2 As Stream = request2.GetResponse().GetResponseStream()
-            Dim reader As StreamReader = New StreamReader(stream2)
-            Dim text2 As String = reader.ReadLine()
+            Dim stream As Stream = request.GetResponse().GetResponseStream()
+            Dim reader As StreamReader = New StreamReader(stream)
+            Dim text As String = reader.ReadLine()
             reader.Close()
 
             Dim obj As Object
-            obj = JsonConvert.DeserializeObject(Of Object)(text2)
+            obj = JsonConvert.DeserializeObject(Of Object)(text)
 
             Dim TxtCodProd, TxtDescrip1 As String
             Dim TxtCodInst, Destacado As Integer
@@ -191,7 +186,7 @@ Partial Public Class Service1
 
         Catch ex As Exception
 
-            HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" + ComillasSql(ex.Message.ToString()) + "','" + Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") + "')", CadenaConex)
+            HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" + ComillasSql(ex.Message) + "','" + Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") + "')", CadenaConex)
 
         End Try
 
@@ -201,24 +196,19 @@ Partial Public Class Service1
 
         Try
             Dim url As String = varUrl + "DownloadSaprod10Ws"
-            Dim Paramet(0) As String
-            Paramet(0) = ""
-
-            Dim wclient2 As New WebClient
-            wclient2.Encoding = System.Text.Encoding.UTF8
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
-            Dim request2 As WebRequest = WebRequest.Create(url)
-            request2.Proxy = WebRequest.GetSystemWebProxy()
-            request2.Method = "GET"
+            Dim request As WebRequest = WebRequest.Create(url)
+            request.Proxy = WebRequest.GetSystemWebProxy()
+            request.Method = "GET"
 
-            Dim stream2 As Stream = request2.GetResponse().GetResponseStream()
-            Dim reader As StreamReader = New StreamReader(stream2)
-            Dim text2 As String = reader.ReadLine()
+            Dim stream As Stream = request.GetResponse().GetResponseStream()
+            Dim reader As StreamReader = New StreamReader(stream)
+            Dim text As String = reader.ReadLine()
             reader.Close()
 
             Dim obj As Object
-            obj = JsonConvert.DeserializeObject(Of Object)(text2)
+            obj = JsonConvert.DeserializeObject(Of Object)(text)
 
             Dim CodProd As String
             Dim Dolar, Pvpdolar1, Pvpdolar2, Pvpdolar3, Costodolar As Double
@@ -292,7 +282,7 @@ Partial Public Class Service1
 
         Catch ex As Exception
 
-            HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" + ComillasSql(ex.Message.ToString()) + "','" + Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") + "')", CadenaConex)
+            HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" + ComillasSql(ex.Message) + "','" + Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") + "')", CadenaConex)
 
         End Try
 
@@ -302,24 +292,19 @@ Partial Public Class Service1
 
         Try
             Dim url As String = varUrl + "DownloadSacodbarWs"
-            Dim Paramet(0) As String
-            Paramet(0) = ""
-
-            Dim wclient2 As New WebClient
-            wclient2.Encoding = System.Text.Encoding.UTF8
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
-            Dim request2 As WebRequest = WebRequest.Create(url)
-            request2.Proxy = WebRequest.GetSystemWebProxy()
-            request2.Method = "GET"
+            Dim request As WebRequest = WebRequest.Create(url)
+            request.Proxy = WebRequest.GetSystemWebProxy()
+            request.Method = "GET"
 
-            Dim stream2 As Stream = request2.GetResponse().GetResponseStream()
-            Dim reader As StreamReader = New StreamReader(stream2)
-            Dim text2 As String = reader.ReadLine()
+            Dim stream As Stream = request.GetResponse().GetResponseStream()
+            Dim reader As StreamReader = New StreamReader(stream)
+            Dim text As String = reader.ReadLine()
             reader.Close()
 
             Dim obj As Object
-            obj = JsonConvert.DeserializeObject(Of Object)(text2)
+            obj = JsonConvert.DeserializeObject(Of Object)(text)
 
             Dim CodAlte, CodProd As String
             Dim i As Integer
@@ -347,7 +332,7 @@ Partial Public Class Service1
 
         Catch ex As Exception
 
-            HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ComillasSql(ex.Message.ToString()) & "','" & DateTime.Now & "')", CadenaConex)
+            HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ComillasSql(ex.Message) & "','" & DateTime.Now & "')", CadenaConex)
 
         End Try
 

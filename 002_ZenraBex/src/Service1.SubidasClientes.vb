@@ -42,7 +42,7 @@ Partial Public Class Service1
             Try
                 ' SecurityProtocol is process-wide, so this affects every later request from the
                 ' service, not only this one.
-                System.Net.ServicePointManager.SecurityProtocol = DirectCast(3072, System.Net.SecurityProtocolType) Or DirectCast(768, System.Net.SecurityProtocolType) Or DirectCast(192, System.Net.SecurityProtocolType)
+                System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12 Or Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls
                 Dim url As String
                 url = varUrl & "SapartWs"
                 Dim byteData As Byte() = Encoding.UTF8.GetBytes(myJson)
@@ -84,14 +84,14 @@ Partial Public Class Service1
                 End If
 
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
             End Try
 
         End If
 
         Catch ex As Exception
-            BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+            BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
         End Try
 
     End Sub
@@ -122,7 +122,7 @@ Partial Public Class Service1
 
 
             Try
-                System.Net.ServicePointManager.SecurityProtocol = DirectCast(3072, System.Net.SecurityProtocolType) Or DirectCast(768, System.Net.SecurityProtocolType) Or DirectCast(192, System.Net.SecurityProtocolType)
+                System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12 Or Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls
                 Dim url As String
                 url = varUrl & "SaclieWs"
                 Dim byteData As Byte() = Encoding.UTF8.GetBytes(myJson)
@@ -155,7 +155,6 @@ Partial Public Class Service1
                     r(puntero) = item.Value
                     puntero = puntero + 1
                 Next
-                puntero = 0
                 ' Any code other than COD_000 or CODE_000 writes no log row.
                 Select Case CStr(r(0))
                     Case "COD_000"
@@ -172,8 +171,8 @@ Partial Public Class Service1
                 End Select
 
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
-                ModulePrincipal.RegistrarLog(ex.Message.ToString)
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                ModulePrincipal.RegistrarLog(ex.Message)
 
 
             End Try
@@ -200,7 +199,7 @@ Partial Public Class Service1
 
 
             Try
-                System.Net.ServicePointManager.SecurityProtocol = DirectCast(3072, System.Net.SecurityProtocolType) Or DirectCast(768, System.Net.SecurityProtocolType) Or DirectCast(192, System.Net.SecurityProtocolType)
+                System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12 Or Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls
                 Dim url As String
                 url = varUrl & "Saclie10Ws"
                 Dim byteData As Byte() = Encoding.UTF8.GetBytes(myJson)
@@ -231,7 +230,6 @@ Partial Public Class Service1
                     r(puntero) = item.Value
                     puntero = puntero + 1
                 Next
-                puntero = 0
                 ' Codes other than COD_000 or CODE_000 leave no log row.
                 Select Case CStr(r(0))
                     Case "COD_000"
@@ -247,7 +245,7 @@ Partial Public Class Service1
                 End Select
 
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.ToString.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & ex.Message.Replace("'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
 
         End If

@@ -45,8 +45,7 @@ Partial Public Class Service1
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
                 Dim url As String = varUrl & "SataxprdWs"
 
-                Dim postData = strjson
-                byteArray = New Text.UTF8Encoding().GetBytes(postData)
+                byteArray = New Text.UTF8Encoding().GetBytes(strjson)
 
                 Dim myRequest As HttpWebRequest = WebRequest.Create(url)
                 myRequest.Method = "POST"
@@ -85,7 +84,6 @@ Partial Public Class Service1
                     myarray(index) = Child.Value
                     index = index + 1
                 Next
-                index = 0
 
 
                 ' The status is taken from whichever property comes first, not by name. The second
@@ -115,7 +113,7 @@ Partial Public Class Service1
             Catch ex As Exception
                 ' Single quotes are doubled so the message can sit inside the SQL string literal.
                 ' The time is stored as text with the day before the month.
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString(), "'", "''") & "','" &
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" &
                                          Format(Date.Now(), "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
             End Try
@@ -153,8 +151,7 @@ Partial Public Class Service1
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
                 Dim url As String = varUrl & "SataxsrvWs"
 
-                Dim postData = strjson
-                byteArray = New Text.UTF8Encoding().GetBytes(postData)
+                byteArray = New Text.UTF8Encoding().GetBytes(strjson)
 
                 Dim myRequest As HttpWebRequest = WebRequest.Create(url)
                 myRequest.Method = "POST"
@@ -188,7 +185,6 @@ Partial Public Class Service1
                     myarray(index) = Child.Value
                     index = index + 1
                 Next
-                index = 0
 
                 item = CStr(myarray(0))
 
@@ -208,7 +204,7 @@ Partial Public Class Service1
                 End If
 
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString(), "'", "''") & "','" &
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" &
                                          Format(Date.Now(), "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
             End Try
@@ -257,8 +253,7 @@ Partial Public Class Service1
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
                 Dim url As String = varUrl & "SainstaWs"
 
-                Dim postData = strjson
-                byteArray = New Text.UTF8Encoding().GetBytes(postData)
+                byteArray = New Text.UTF8Encoding().GetBytes(strjson)
 
                 Dim myRequest As HttpWebRequest = WebRequest.Create(url)
                 myRequest.Method = "POST"
@@ -288,7 +283,6 @@ Partial Public Class Service1
                     myarray(index) = Child.Value
                     index = index + 1
                 Next
-                index = 0
 
                 item = CStr(myarray(0))
 
@@ -309,7 +303,7 @@ Partial Public Class Service1
 
                 End If
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString(), "'", "''") & "','" &
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" &
                                          Format(Date.Now(), "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
             End Try
@@ -363,8 +357,7 @@ Partial Public Class Service1
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
                 Dim url As String = varUrl & "SaacxcWs"
 
-                Dim postData = strjson
-                Dim byteArray = New Text.UTF8Encoding().GetBytes(postData)
+                Dim byteArray = New Text.UTF8Encoding().GetBytes(strjson)
 
                 Dim myRequest As HttpWebRequest = WebRequest.Create(url)
                 myRequest.Method = "POST"
@@ -405,7 +398,7 @@ Partial Public Class Service1
                 End If
 
             Catch ex As Exception
-                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString(), "'", "''") & "','" &
+                BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" &
                                          Format(Date.Now(), "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
             End Try

@@ -89,8 +89,8 @@ Partial Public Class Service1
                 ' service, not just this one.
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
                 Dim URI As String = varUrl & "SaprodWs"
-                Dim newPost As New UTF8Encoding
-                Dim byteData() As Byte = newPost.GetBytes(JSON)
+                Dim encoding As New UTF8Encoding
+                Dim byteData() As Byte = encoding.GetBytes(JSON)
                 ' Unlike the Saprod upload, SAPROD_10 and SACODBAR are read in full and never
                 ' deleted, so every run sends the whole table again.
                 Dim request As HttpWebRequest = WebRequest.Create(URI)
@@ -117,14 +117,14 @@ Partial Public Class Service1
                 reader = New StreamReader(respuesta.GetResponseStream())
                 ' Only the first line is read, so the reply must be a single-line JSON object.
                 ' Anything else makes JObject.Parse throw, and the Catch logs that.
-                Dim tstr As String = reader.ReadLine()
+                Dim respuestaTexto As String = reader.ReadLine()
                 respuesta.Close()
 
                 ' The array holds 111 slots (indexes 0 to 110). A reply with more top-level
                 ' properties throws IndexOutOfRangeException, which also ends in the Catch.
                 Dim arr(110) As Object
                 Dim cont As Integer
-                Dim results As List(Of JToken) = JObject.Parse(tstr).Children().ToList
+                Dim results As List(Of JToken) = JObject.Parse(respuestaTexto).Children().ToList
 
                 cont = 0
 
@@ -132,8 +132,6 @@ Partial Public Class Service1
                     arr(cont) = item.Value
                     cont = cont + 1
                 Next
-
-                cont = 0
 
                 ' The reply is read by property position, not name: the first property's value is
                 ' the result code and the second, when present, is its message.
@@ -157,7 +155,7 @@ Partial Public Class Service1
             Catch ex As Exception
                 ' Any failure from the request, the response or the parsing is logged here with
                 ' its message, quotes doubled for the SQL literal.
-                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
 
         End If
@@ -202,8 +200,8 @@ Partial Public Class Service1
 
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
                 Dim URI As String = varUrl & "Saprod10Ws"
-                Dim newPost As New UTF8Encoding
-                Dim byteData() As Byte = newPost.GetBytes(JSON)
+                Dim encoding As New UTF8Encoding
+                Dim byteData() As Byte = encoding.GetBytes(JSON)
                 Dim request As HttpWebRequest = WebRequest.Create(URI)
                 Dim respuesta As HttpWebResponse
                 Dim reader As StreamReader
@@ -220,12 +218,12 @@ Partial Public Class Service1
 
                 respuesta = request.GetResponse()
                 reader = New StreamReader(respuesta.GetResponseStream())
-                Dim tstr As String = reader.ReadLine()
+                Dim respuestaTexto As String = reader.ReadLine()
                 respuesta.Close()
 
                 Dim arr(110) As Object
                 Dim cont As Integer
-                Dim results As List(Of JToken) = JObject.Parse(tstr).Children().ToList
+                Dim results As List(Of JToken) = JObject.Parse(respuestaTexto).Children().ToList
 
                 cont = 0
 
@@ -233,8 +231,6 @@ Partial Public Class Service1
                     arr(cont) = item.Value
                     cont = cont + 1
                 Next
-
-                cont = 0
 
                 ' The first reply property is the code, with the same COD_000 and CODE_000
                 ' meanings as in Upload_Saprod.
@@ -249,7 +245,7 @@ Partial Public Class Service1
                 End If
 
             Catch ex As Exception
-                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
 
         End If
@@ -284,8 +280,8 @@ Partial Public Class Service1
 
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
                 Dim URI As String = varUrl & "SacodbarWs"
-                Dim newPost As New UTF8Encoding
-                Dim byteData() As Byte = newPost.GetBytes(JSON)
+                Dim encoding As New UTF8Encoding
+                Dim byteData() As Byte = encoding.GetBytes(JSON)
                 Dim request As HttpWebRequest = WebRequest.Create(URI)
                 Dim respuesta As HttpWebResponse
                 Dim reader As StreamReader
@@ -302,12 +298,12 @@ Partial Public Class Service1
 
                 respuesta = request.GetResponse()
                 reader = New StreamReader(respuesta.GetResponseStream())
-                Dim tstr As String = reader.ReadLine()
+                Dim respuestaTexto As String = reader.ReadLine()
                 respuesta.Close()
 
                 Dim arr(110) As Object
                 Dim cont As Integer
-                Dim results As List(Of JToken) = JObject.Parse(tstr).Children().ToList
+                Dim results As List(Of JToken) = JObject.Parse(respuestaTexto).Children().ToList
 
                 cont = 0
 
@@ -315,8 +311,6 @@ Partial Public Class Service1
                     arr(cont) = item.Value
                     cont = cont + 1
                 Next
-
-                cont = 0
 
                 Dim CodResp As String = arr(0)
 
@@ -329,7 +323,7 @@ Partial Public Class Service1
                 End If
 
             Catch ex As Exception
-                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message.ToString, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(ex.Message, "'", "''") & "','" & Format(Date.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
             End Try
 
         End If

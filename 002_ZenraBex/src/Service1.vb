@@ -162,7 +162,7 @@ Partial Public Class Service1
             ' Re-enabling after a failure keeps this sync running, and the next attempt comes
             ' 15000 ms later.
             Me.tim_Reg_Syncher_1.Enabled = (activo = "1")
-            RegistrarLog("TRY GENERAL: " + ex.Message.ToString)
+            RegistrarLog("TRY GENERAL: " + ex.Message)
         End Try
     End Sub
 
@@ -196,7 +196,7 @@ Partial Public Class Service1
             Me.tim_Reg_Syncher_2.Enabled = (activo = "1")
         Catch ex As Exception
             Me.tim_Reg_Syncher_2.Enabled = (activo = "1")
-            RegistrarLog("TRY GENERAL: " + ex.Message.ToString)
+            RegistrarLog("TRY GENERAL: " + ex.Message)
         End Try
     End Sub
 
@@ -232,7 +232,7 @@ Partial Public Class Service1
             Me.tim_Reg_Syncher_3.Enabled = (activo = "1")
         Catch ex As Exception
             Me.tim_Reg_Syncher_3.Enabled = (activo = "1")
-            RegistrarLog("TRY GENERAL: " + ex.Message.ToString)
+            RegistrarLog("TRY GENERAL: " + ex.Message)
         End Try
     End Sub
     Private Sub tim_Reg_Syncher_4_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles tim_Reg_Syncher_4.Elapsed
@@ -267,7 +267,7 @@ Partial Public Class Service1
             Me.tim_Reg_Syncher_4.Enabled = (activo = "1")
         Catch ex As Exception
             Me.tim_Reg_Syncher_4.Enabled = (activo = "1")
-            RegistrarLog("TRY GENERAL: " + ex.Message.ToString)
+            RegistrarLog("TRY GENERAL: " + ex.Message)
         End Try
     End Sub
 
@@ -299,7 +299,7 @@ Partial Public Class Service1
             Me.tim_Reg_Syncher_5.Enabled = (activo = "1")
         Catch ex As Exception
             Me.tim_Reg_Syncher_5.Enabled = (activo = "1")
-            RegistrarLog("TRY GENERAL: " + ex.Message.ToString)
+            RegistrarLog("TRY GENERAL: " + ex.Message)
         End Try
     End Sub
 
@@ -330,7 +330,7 @@ Partial Public Class Service1
             Me.tim_Reg_Syncher_6.Enabled = (activo = "1")
         Catch ex As Exception
             Me.tim_Reg_Syncher_6.Enabled = (activo = "1")
-            RegistrarLog("TRY GENERAL: " + ex.Message.ToString)
+            RegistrarLog("TRY GENERAL: " + ex.Message)
         End Try
     End Sub
 End Class
