@@ -25,7 +25,7 @@ Public Class SaconfDetails
     ''' <summary>
     ''' Imagen is Nothing until set, so check it before reading Length.
     ''' </summary>
-    Private m_imegen As Byte()
+    Private m_imagen As Byte()
     Private m_evento As String
 
     Property Serial() As String
@@ -133,10 +133,10 @@ Public Class SaconfDetails
     ''' </summary>
     Property Imagen() As Byte()
         Get
-            Return Me.m_imegen
+            Return Me.m_imagen
         End Get
         Set(value As Byte())
-            Me.m_imegen = value
+            Me.m_imagen = value
         End Set
     End Property
 
