@@ -27,16 +27,16 @@ Partial Public Class Service1
         vTabla = BaseDatos.HacerQuery("SELECT TOP 1000 Id,CodProd,NroUnico,IsNull(CodAlte,'') As CodAlte,Cantidad,EsUnid,EsServ,EsFijo,Evento FROM DsPedSaPart ", CadenaConex)
         ' With an empty queue nothing is posted or logged.
         If vTabla.Rows.Count > 0 Then
-            Dim jsonSapart As New List(Of SapartDetails)
+            Dim listaSapart As New List(Of SapartDetails)
 
             For i As Integer = 0 To vTabla.Rows.Count - 1
 
-                jsonSapart.Add(New SapartDetails With {.Serial = LicSaint, .CodProd = vTabla.Rows(i).Item("CodProd"), .NroUnico = vTabla.Rows(i).Item("NroUnico"), .CodAlte = vTabla.Rows(i).Item("CodAlte"),
+                listaSapart.Add(New SapartDetails With {.Serial = LicSaint, .CodProd = vTabla.Rows(i).Item("CodProd"), .NroUnico = vTabla.Rows(i).Item("NroUnico"), .CodAlte = vTabla.Rows(i).Item("CodAlte"),
                      .Cantidad = vTabla.Rows(i).Item("Cantidad"), .EsUnid = vTabla.Rows(i).Item("EsUnid"), .EsServ = vTabla.Rows(i).Item("EsServ"),
                 .EsFijo = vTabla.Rows(i).Item("EsFijo"), .Evento = vTabla.Rows(i).Item("Evento")})
             Next
 
-            Dim myJson As String = (Newtonsoft.Json.JsonConvert.SerializeObject(jsonSapart))
+            Dim myJson As String = (Newtonsoft.Json.JsonConvert.SerializeObject(listaSapart))
 
 
             Try
@@ -104,13 +104,13 @@ Partial Public Class Service1
         Dim vTabla As DataTable
         vTabla = BaseDatos.HacerQuery("SELECT TOP 1000  * FROM DsPedSaClie ", CadenaConex)
         If vTabla.Rows.Count > 0 Then
-            Dim jsonClientes As New List(Of SaclieDetails)
+            Dim listaClientes As New List(Of SaclieDetails)
 
             For i As Integer = 0 To vTabla.Rows.Count - 1
 
                 ' Optional text columns turn NULL into "", and Rif is read from column ID3.
                 ' CodClie, Descrip, Activo and Evento are copied as they are.
-                jsonClientes.Add(New SaclieDetails With {.CodClie = vTabla.Rows(i).Item("CodClie"), .Descrip = vTabla.Rows(i).Item("Descrip"),
+                listaClientes.Add(New SaclieDetails With {.CodClie = vTabla.Rows(i).Item("CodClie"), .Descrip = vTabla.Rows(i).Item("Descrip"),
                         .Activo = vTabla.Rows(i).Item("Activo"), .Direc1 = IIf(IsDBNull(vTabla.Rows(i).Item("Direc1")) = True, "", vTabla.Rows(i).Item("Direc1")),
                         .Direc2 = IIf(IsDBNull(vTabla.Rows(i).Item("Direc2")) = True, "", vTabla.Rows(i).Item("Direc2")), .Rif = IIf(IsDBNull(vTabla.Rows(i).Item("ID3")) = True, "", vTabla.Rows(i).Item("ID3")), .Email = IIf(IsDBNull(vTabla.Rows(i).Item("Email")) = True, "", vTabla.Rows(i).Item("Email")),
                         .Telef = IIf(IsDBNull(vTabla.Rows(i).Item("Telef")) = True, "", vTabla.Rows(i).Item("Telef")), .CodZona = IIf(IsDBNull(vTabla.Rows(i).Item("CodZona")) = True, "", vTabla.Rows(i).Item("CodZona")),
@@ -118,7 +118,7 @@ Partial Public Class Service1
                         .Evento = vTabla.Rows(i).Item("Evento")})
             Next
 
-            Dim myJson As String = (Newtonsoft.Json.JsonConvert.SerializeObject(jsonClientes))
+            Dim myJson As String = (Newtonsoft.Json.JsonConvert.SerializeObject(listaClientes))
 
 
             Try
@@ -186,16 +186,16 @@ Partial Public Class Service1
         Dim vTabla As DataTable
         vTabla = BaseDatos.HacerQuery("SELECT TOP 1000 * FROM DsPedSaClie10 ", CadenaConex)
         If vTabla.Rows.Count > 0 Then
-            Dim jsonClientes As New List(Of Saclie10Details)
+            Dim listaClientes As New List(Of Saclie10Details)
 
             For i As Integer = 0 To vTabla.Rows.Count - 1
 
-                jsonClientes.Add(New Saclie10Details With {.CodClie = vTabla.Rows(i).Item("CodClie"), .addPedido = vTabla.Rows(i).Item("addPedido"),
+                listaClientes.Add(New Saclie10Details With {.CodClie = vTabla.Rows(i).Item("CodClie"), .addPedido = vTabla.Rows(i).Item("addPedido"),
                         .Limite = vTabla.Rows(i).Item("Limite"),
                         .Evento = vTabla.Rows(i).Item("Evento")})
             Next
 
-            Dim myJson As String = (Newtonsoft.Json.JsonConvert.SerializeObject(jsonClientes))
+            Dim myJson As String = (Newtonsoft.Json.JsonConvert.SerializeObject(listaClientes))
 
 
             Try

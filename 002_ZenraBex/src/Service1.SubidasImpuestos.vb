@@ -71,7 +71,7 @@ Partial Public Class Service1
                 response.Close()
 
                 Dim item As String
-                Dim myarray(110) As Object
+                Dim campos(110) As Object
 
 
                 ' Only the first line of the response is parsed, so the service must return its
@@ -81,14 +81,14 @@ Partial Public Class Service1
                 Dim itemList = JObject.Parse(result).Children.ToList()
                 Dim index As Integer = 0
                 For Each Child As JProperty In itemList
-                    myarray(index) = Child.Value
+                    campos(index) = Child.Value
                     index = index + 1
                 Next
 
 
                 ' The status is taken from whichever property comes first, not by name. The second
                 ' property is read as the message.
-                item = CStr(myarray(0))
+                item = CStr(campos(0))
 
                 ' "COD_000" deletes the sent rows and logs a success row, and "CODE_000" logs the
                 ' service's error text. Any other status writes no log row at all, and the rows
@@ -103,9 +103,9 @@ Partial Public Class Service1
                 End If
 
                 If item = "CODE_000" Then
-                    ' If the reply has only one property, myarray(1) is Nothing. ToString then
+                    ' If the reply has only one property, campos(1) is Nothing. ToString then
                     ' throws, and the catch logs that exception message instead.
-                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "TRY CATCH TABLA SATAXPRD" & " - " & Replace(myarray(1).ToString(), "'", "''") & "' ," & "'" &
+                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "TRY CATCH TABLA SATAXPRD" & " - " & Replace(campos(1).ToString(), "'", "''") & "' ," & "'" &
                                      Format(Date.Now(), "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
                 End If
@@ -174,7 +174,7 @@ Partial Public Class Service1
                 response.Close()
 
                 Dim item As String
-                Dim myarray(110) As Object
+                Dim campos(110) As Object
 
 
                 ' Positional parsing with the same 111-property limit and the same first-line-only
@@ -182,11 +182,11 @@ Partial Public Class Service1
                 Dim itemList = JObject.Parse(result).Children.ToList()
                 Dim index As Integer = 0
                 For Each Child As JProperty In itemList
-                    myarray(index) = Child.Value
+                    campos(index) = Child.Value
                     index = index + 1
                 Next
 
-                item = CStr(myarray(0))
+                item = CStr(campos(0))
 
                 If item = "COD_000" Then
                     For i = 0 To dt.Rows.Count - 1
@@ -198,7 +198,7 @@ Partial Public Class Service1
                 End If
 
                 If item = "CODE_000" Then
-                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "TRY CATCH TABLA SATAXSRV" & " - " & Replace(myarray(1).ToString(), "'", "''") & "' ," & "'" &
+                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "TRY CATCH TABLA SATAXSRV" & " - " & Replace(campos(1).ToString(), "'", "''") & "' ," & "'" &
                                          Format(Date.Now(), "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
                 End If
@@ -274,17 +274,17 @@ Partial Public Class Service1
                 response.Close()
 
                 Dim item As String
-                Dim myarray(110) As Object
+                Dim campos(110) As Object
 
 
                 Dim itemList = JObject.Parse(result).Children.ToList()
                 Dim index As Integer = 0
                 For Each Child As JProperty In itemList
-                    myarray(index) = Child.Value
+                    campos(index) = Child.Value
                     index = index + 1
                 Next
 
-                item = CStr(myarray(0))
+                item = CStr(campos(0))
 
                 If item = "COD_000" Then
                     ' The rows leave the queue only once the service has taken them, as in the
@@ -298,7 +298,7 @@ Partial Public Class Service1
                 End If
 
                 If item = "CODE_000" Then
-                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "TRY CATCH TABLA SAINSTA" & " - " & Replace(myarray(1).ToString(), "'", "''") & "' ," & "'" &
+                    BaseDatos.HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & "TRY CATCH TABLA SAINSTA" & " - " & Replace(campos(1).ToString(), "'", "''") & "' ," & "'" &
                                          Format(Date.Now(), "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
 
                 End If
