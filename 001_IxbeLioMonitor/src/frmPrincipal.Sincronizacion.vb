@@ -262,12 +262,12 @@ Partial Public Class frmPrincipal
                     ' GetResponse throws a WebException for error status codes, so those end up in
                     ' the Catch block and in the log.
                     Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
-                    Dim echo As String = New StreamReader(response.GetResponseStream()).ReadToEnd
+                    Dim respuestaTexto As String = New StreamReader(response.GetResponseStream()).ReadToEnd
                     response.Close()
 
                     ' Success is logged when the body's "success" is COD_000; any other code logs
                     ' the service's "mensaje".
-                    Dim respuesta As JObject = JObject.Parse(echo)
+                    Dim respuesta As JObject = JObject.Parse(respuestaTexto)
                     If CStr(respuesta("success")) = "COD_000" Then
                         HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SACONF','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                     Else
@@ -332,19 +332,19 @@ Partial Public Class frmPrincipal
                 requestStream.Close()
 
                 Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
-                Dim echo As String = New StreamReader(response.GetResponseStream()).ReadToEnd
+                Dim respuestaTexto As String = New StreamReader(response.GetResponseStream()).ReadToEnd
                 response.Close()
 
                 Try
 
-                    Dim normalModelObj As JObject = JObject.Parse(echo)
+                    Dim respuesta As JObject = JObject.Parse(respuestaTexto)
 
                     ' "COD_000" in the success field marks an accepted upload. Any other code logs
                     ' the service's mensaje text instead.
-                    If normalModelObj("success") = "COD_000" Then
+                    If respuesta("success") = "COD_000" Then
                         HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SAEXIS' ,'" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                     Else
-                        HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(normalModelObj("mensaje").ToString, "'", "''") & "' ,'" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
+                        HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('" & Replace(respuesta("mensaje").ToString, "'", "''") & "' ,'" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                     End If
 
                 Catch ex As Exception
@@ -412,10 +412,10 @@ Partial Public Class frmPrincipal
                 requestStream.Close()
 
                 Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
-                Dim echo As String = New StreamReader(response.GetResponseStream()).ReadToEnd
+                Dim respuestaTexto As String = New StreamReader(response.GetResponseStream()).ReadToEnd
                 response.Close()
 
-                Dim respuesta As JObject = JObject.Parse(echo)
+                Dim respuesta As JObject = JObject.Parse(respuestaTexto)
                 If CStr(respuesta("success")) = "COD_000" Then
                     HacerQuery("INSERT INTO IxbeLio_Log (Descripcion,Fecha) VALUES ('UPLOAD TABLA SSUSRS','" & Format(DateTime.Now, "dd/MM/yyyy HH:mm:ss") & "')", CadenaConex)
                 Else
